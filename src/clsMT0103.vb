@@ -606,6 +606,49 @@ Friend Module mod返品
 
     End Function
 
+    '==============================================================================
+    '       機能:   MATE2 の返品明細１行追加（fncAdd返品明細 の行に品番・色・サイズ等を加える）
+    '==============================================================================
+    Public Function fncAdd返品明細Mate2(ByVal strRowData() As String, _
+                                      ByVal udtSYOHN As clsSYOHN.mclsSYOHN.Data) As Integer
+        Dim intRet As Integer = fncAdd返品明細(strRowData, udtSYOHN)
+        If intRet < 0 Then Return intRet
+
+        Dim udtM As clsSITZ.ClsSITZ.Data_M = mlstM(mlstM.Count - 1)
+        With udtM
+            .strHINBAN = udtSYOHN.mstrHINBAN
+            .intCOLONO = udtSYOHN.mintCOLONO
+            .intSIZENO = udtSYOHN.mintSIZENO
+            .intKISETU = udtSYOHN.mintKISETU
+            .intKIKAKCD1 = udtSYOHN.mintKIKAKCD1
+            .intKIKAKCD2 = udtSYOHN.mintKIKAKCD2
+            .intKIKAKCD3 = udtSYOHN.mintKIKAKCD3
+            .intKIKAKCD4 = udtSYOHN.mintKIKAKCD4
+            .intKIKAKCD5 = udtSYOHN.mintKIKAKCD5
+            .intKIKAKCD6 = udtSYOHN.mintKIKAKCD6
+            .intHINKUBN1 = udtSYOHN.mintHINKUBN1
+            .intHINKUBN2 = udtSYOHN.mintHINKUBN2
+            .intGENKA = udtSYOHN.mintGENKA
+            .intPRES = udtSYOHN.mintPRES
+            .strNAME = udtSYOHN.mstrNM
+            .strCOLONAME = fncTrimByteSize(fncGetNM_MyTable(gdtbCOLOR, .intCOLONO), 10)
+            .strSIZENAME = fncGetSIZE_NM(0, .intSIZENO, .intBUMON)
+            .strHINKUBNNM = fncGet品番区分名称(.intHINKUBN1, .intHINKUBN2)
+            .strKISETUNM = fncGetNM_MyTable(gdtb季節, .intKISETU)
+            .intSIRTAX = .intTAXKUBN
+        End With
+        mlstM(mlstM.Count - 1) = udtM
+
+        Return intRet
+    End Function
+
+    '==============================================================================
+    '       機能:   MATE2 の返品伝票１回分Insert（明細は fncAdd返品明細Mate2 で同じ一覧に溜まる）
+    '==============================================================================
+    Public Function fnc返品Mate2_1伝票_Insert() As Boolean
+        Return fnc返品_1伝票_Insert()
+    End Function
+
     Public Sub subClear返品()
         If mlstM IsNot Nothing Then mlstM.Clear()
         If mlstBara IsNot Nothing Then mlstBara.Clear()
