@@ -49,7 +49,7 @@ Friend Module modDBAccess
 
     '行の値を構造体へ。行に無い列のフィールドはそのまま
     Friend Sub subRowToData(Of T As Structure)(ByVal dr As DataRow, ByRef udtData As T)
-        Dim objBox As Object = udtData
+        Dim objBox As ValueType = udtData      'Object だと引数渡しで複製されるため ValueType
         For Each fld As FieldInfo In GetType(T).GetFields()
             Dim strCol As String = fncColumnName(fld.Name)
             If dr.Table.Columns.Contains(strCol) AndAlso Not dr.IsNull(strCol) Then
