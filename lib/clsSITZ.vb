@@ -147,7 +147,7 @@ Namespace clsSITZ
                         With mudtM(i)
                             '発注からの仕入（MATE2）：発注行の仕入数・仕入完了日を更新
                             If .intHDenp <> 0 Then
-                                fncExecute(mcnnMate, trn, "UPDATE HACYM SET SIKOSU = NVL(SIKOSU,0) + :KOSU, SIENDDATE = :ENDDATE " &
+                                fncExecute(mcnnMate, trn, "UPDATE HACYM SET SIKOSU = NVL(SIKOSU,0) + :KOSU, SIENDDATE = GREATEST(NVL(SIENDDATE,0), :ENDDATE) " &
                                            "WHERE KAISYA = :KAISYA AND S_DATE = :S_DATE AND TENPO = :TENPO AND SIIRE = :SIIRE AND DENP = :DENP AND GYO = :GYO",
                                            "KOSU", .intHSIKosu, "ENDDATE", .intHSIENDDate, "KAISYA", mintKaisya, "S_DATE", .intHSDate,
                                            "TENPO", .intHTenpo, "SIIRE", .intHSiire, "DENP", .intHDenp, "GYO", .intHGyo)
