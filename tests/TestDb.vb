@@ -39,6 +39,15 @@ Friend Module TestDb
         Return dtb
     End Function
 
+    ''' <summary>Each row as its values joined by spaces (numbers without trailing zeros, text trimmed).</summary>
+    Friend Function fncTexts(ByVal strSQL As String) As String()
+        Dim lst As New List(Of String)
+        For Each dr As DataRow In fncRows(strSQL).Rows
+            lst.Add(String.Join(" ", Array.ConvertAll(dr.ItemArray, Function(o) If(TypeOf o Is Decimal, CDec(o).ToString("0.###"), o.ToString.Trim))))
+        Next
+        Return lst.ToArray()
+    End Function
+
     ''' <summary>Empties every table but the system master, then adds the shops, products and the like the jobs look up.</summary>
     Friend Sub subResetData()
         For Each strTable In {"TENPO", "SNAME", "REGMF", "BUMON", "SYOHN", "SIIRE", "SETMF", "SYOHN_H", "TAXMF", "HINBAN", "KMF",

@@ -4,7 +4,7 @@
 set -eu
 top=$(cd "$(dirname "$0")/.." && pwd)
 bash "$top/stubs/start-mariadb.sh"
-dotnet build "$top/tests/MT0103.Tests.vbproj" -nologo -v q
+dotnet build "$top/tests/MT0103.Tests.vbproj" -nologo -v q -clp:ErrorsOnly
 cd "$top/tests/bin/Debug/net48"
 run() { MONO_IOMAP=all mono xunit.console.exe MT0103.Tests.dll -noappdomain "$@"; }
 if [ -n "${DISPLAY:-}" ]; then run "$@" | tee /tmp/mt0103-tests.log; else xvfb-run -a bash -c "$(declare -f run); run $*" | tee /tmp/mt0103-tests.log; fi
