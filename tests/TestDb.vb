@@ -69,10 +69,11 @@ Friend Module TestDb
         fncExec("INSERT INTO SNAME (KAISYA, MAIN, SUB, NM) VALUES (1, 8, 3, '赤')")
     End Sub
 
-    ''' <summary>A window of the program, loaded as MT0103_Load does (settings, Handy folder, record width), not shown.</summary>
+    ''' <summary>The program's window (the default instance, which the modules' frmMT0103.lblXxx reach), loaded as MT0103_Load
+    ''' does (settings, Handy folder, record width), not shown. Disposing it lets the next test have a new one.</summary>
     Friend Function fncNewForm() As frmMT0103
         subStart()
-        Dim frm As New frmMT0103
+        Dim frm As frmMT0103 = Global.MT0103.My.MyProject.Forms.frmMT0103
         fncCall(frm, "MT0103_Load", frm, EventArgs.Empty)
         Return frm
     End Function
