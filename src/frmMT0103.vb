@@ -1244,10 +1244,10 @@ Public Class frmMT0103
         ' NVL turns nulls into 0 or a space, so CInt(dr("OPEN_SW")) never meets DBNull. A register
         ' with a null OPEN_SW counts as 0 and is processed.
         strSQL += "  NVL(NM         ,' ' ) "
-        strSQL += " ,NVL(OPEN_SW    ,0   ) "
+        strSQL += " ,NVL(OPEN_SW    ,0   ) OPEN_SW "
         strSQL += " ,NVL(PC_IP      ,' ' ) "
-        strSQL += " ,NVL(TANMATU    ,' ' ) "
-        strSQL += " ,NVL(JYUSIN_DIR ,' ' ) "
+        strSQL += " ,NVL(TANMATU    ,' ' ) TANMATU "
+        strSQL += " ,NVL(JYUSIN_DIR ,' ' ) JYUSIN_DIR "
         strSQL += " ,NVL(RECVDATE   ,0   ) "
         strSQL += " ,NVL(RECVTIME   ,0   ) "
         strSQL += " ,NVL(RECV       ,0   ) "
@@ -1291,12 +1291,12 @@ Public Class frmMT0103
             Exit Sub
         End If
 
-        For Each eFile As String In My.Computer.FileSystem.GetFiles(strRecvDir, FileIO.SearchOption.SearchTopLevelOnly, "SEND-TEN")
+        For Each eFile As String In My.Computer.FileSystem.GetFiles(strRecvDir, FileIO.SearchOption.SearchTopLevelOnly, C_FILE_REG & "*")
             If eFile.ToUpper.IndexOf("-URIAGE.CSV") > 0 Then
                 strNowFile = eFile
                 ' The file is renamed before loading so it no longer matches -URIAGE and is not
                 ' picked up again. A failed rename leaves it for a later pass.
-                strReName = strNowFile.Replace("-URIAGE", "-RENAME")
+                strReName = IO.Path.GetFileName(strNowFile).Replace("-URIAGE", "-RENAME")
                 If fncReName(strNowFile, strReName) = False Then
                     'ﾘﾈｰﾑ失敗、ループ脱出
                     Exit For

@@ -25,7 +25,7 @@ Module mod売上Pos
 
                 strFields = tmpSiiredatafile.ReadFields
 
-                If strFields(0) <> "01" Then
+                If strFields(Field_M.KUBN) <> C_KUBN_URIAGE Then
 
                 Else   '正常処理
 
@@ -36,7 +36,7 @@ Module mod売上Pos
 
                                 If mlstM(mlstM.Count - 1).intMKUBN = 1 Then '売上区分が 1("バラ") の商品がある場合
 
-                                    intIdx = fncAdd売上バラ(mlstM(mlstM.Count), mlstBara, CInt(strFields(2)))
+                                    intIdx = fncAdd売上バラ(mlstM(mlstM.Count - 1), mlstBara, CInt(strFields(2)))
 
                                     If intIdx < 0 Then
 
@@ -52,7 +52,7 @@ Module mod売上Pos
 
                         Case "61"
                             subSetGoukeiData(strFields, mlstT)
-                            If strFields(0) = "0" Then
+                            If strFields(Field_G.FLG_END) = C_GOUKEI_END Then
                                 subCheckInsert(strFileName)
                             End If
 
