@@ -51,9 +51,7 @@ Namespace clsHACF
             Dim trn As OracleTransaction = Nothing
             Try
                 trn = mcnnMate.BeginTransaction()
-                For i As Integer = 1 To mintM_udt_Max
-                    fncInsertData(mcnnMate, trn, "HACFL", mudtM(i))
-                Next
+                subInsertAll(mcnnMate, trn, "HACFL", mudtM, mintM_udt_Max, New Object() {})
                 trn.Commit()
                 Return True
             Catch ex As Exception

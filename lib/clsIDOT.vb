@@ -84,16 +84,11 @@ Namespace clsIDOT
                 trn = mcnnMate.BeginTransaction()
                 With mudtKey
                     '伝票番号の採番
-                    .intDENP = CInt(fncSelect(mcnnMate, "SELECT NVL(MAX(DENP),0) + 1 FROM IDOTZM WHERE KAISYA = :KAISYA AND TENPO = :TENPO",
-                                              "KAISYA", .intKAISYA, "TENPO", .intTENPO).Rows(0)(0))
+                    .intDENP = fncNextDENP(mcnnMate, "IDOTZM", .intKAISYA, .intTENPO)
                     Dim aryKey() As Object = {"KAISYA", .intKAISYA, "S_DATE", .intS_DATE, "TENPO", .intTENPO, "ATEN", .intATEN, "KUBN", .intKUBN,
                                               "DDATE", .intDDATE, "DENP", .intDENP, "TNMTNO", mintTNMTNO, "PGMID", mstrPGMID}
-                    For i As Integer = 1 To mintM_udt_Max
-                        fncInsertData(mcnnMate, trn, "IDOTZM", mudtM(i), aryKey)
-                    Next
-                    For i As Integer = 1 To mintMB_udt_Max
-                        fncInsertData(mcnnMate, trn, "IDOTZB", mudtMB(i), aryKey)
-                    Next
+                    subInsertAll(mcnnMate, trn, "IDOTZM", mudtM, mintM_udt_Max, aryKey)
+                    subInsertAll(mcnnMate, trn, "IDOTZB", mudtMB, mintMB_udt_Max, aryKey)
                 End With
                 trn.Commit()
                 Return True

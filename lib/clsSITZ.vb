@@ -154,9 +154,7 @@ Namespace clsSITZ
                             End If
                         End With
                     Next
-                    For i As Integer = 1 To mintMB_udt_Max
-                        fncInsertData(mcnnMate, trn, "SITZB", mudtMB(i), aryKey)
-                    Next
+                    subInsertAll(mcnnMate, trn, "SITZB", mudtMB, mintMB_udt_Max, aryKey)
                 End With
                 trn.Commit()
                 Return True

@@ -82,16 +82,11 @@ Namespace clsTNAT
                 trn = mcnnMate.BeginTransaction()
                 With mudtKey
                     '伝票番号の採番
-                    .intDENP = CInt(fncSelect(mcnnMate, "SELECT NVL(MAX(DENP),0) + 1 FROM TNATZM WHERE KAISYA = :KAISYA AND TENPO = :TENPO",
-                                              "KAISYA", .intKAISYA, "TENPO", .intTENPO).Rows(0)(0))
+                    .intDENP = fncNextDENP(mcnnMate, "TNATZM", .intKAISYA, .intTENPO)
                     Dim aryKey() As Object = {"KAISYA", .intKAISYA, "TENPO", .intTENPO, "HTNO", .intHTNO, "DENP", .intDENP, "KUBN", .intKUBN,
                                               "TNMTNO", mintTNMTNO, "PGMID", mstrPGMID}
-                    For i As Integer = 1 To mintM_udt_Max
-                        fncInsertData(mcnnMate, trn, "TNATZM", mudtM(i), aryKey)
-                    Next
-                    For i As Integer = 1 To mintMB_udt_Max
-                        fncInsertData(mcnnMate, trn, "TNATZB", mudtMB(i), aryKey)
-                    Next
+                    subInsertAll(mcnnMate, trn, "TNATZM", mudtM, mintM_udt_Max, aryKey)
+                    subInsertAll(mcnnMate, trn, "TNATZB", mudtMB, mintMB_udt_Max, aryKey)
                 End With
                 trn.Commit()
                 Return True

@@ -142,19 +142,13 @@ Namespace clsURTZ
                 With mudtKey
                     Dim aryKey() As Object = {"KAISYA", mintKaisya, "S_DATE", .intS_DATE, "TENPO", .intTENPO, "REGNO", .intREGNO, "KUBN", .intKUBN,
                                               "KYAKU", .lngKYAKU, "DDATE", .intDDATE, "DENP", .intDENP}
-                    For i As Integer = 1 To mintM_udt_Max
-                        fncInsertData(mcnnMate, trn, "URTZM", mudtM(i), aryKey)
-                    Next
-                    For i As Integer = 1 To mintMB_udt_Max
-                        fncInsertData(mcnnMate, trn, "URTZB", mudtMB(i), aryKey)
-                    Next
+                    subInsertAll(mcnnMate, trn, "URTZM", mudtM, mintM_udt_Max, aryKey)
+                    subInsertAll(mcnnMate, trn, "URTZB", mudtMB, mintMB_udt_Max, aryKey)
                     Dim lstT As New List(Of Object)(aryKey)
                     lstT.AddRange(New Object() {"CCD", .lngCCD, "SETDATE", CInt(Format(Today, "yyyyMMdd")), "HENDATE", 0, "DELDATE", 0,
                                                 "KOSDATE", CInt(Format(Today, "yyyyMMdd")), "KOSTIME", CInt(Format(Now, "HHmmss")),
                                                 "TNMTNO", mintTNMTNO, "PGMID", mstrPGMID})
-                    For i As Integer = 1 To mintT_udt_Max
-                        fncInsertData(mcnnMate, trn, "URTZT", mudtT(i), lstT.ToArray())
-                    Next
+                    subInsertAll(mcnnMate, trn, "URTZT", mudtT, mintT_udt_Max, lstT.ToArray())
                 End With
                 trn.Commit()
                 Return True

@@ -77,4 +77,18 @@ Friend Module modDBAccess
         Return fncExecute(cnn, trn, strSQL, lstParam.ToArray())
     End Function
 
+    '配列の 1 から intMax までを INSERT（0 は未使用）
+    Friend Sub subInsertAll(ByVal cnn As OracleConnection, ByVal trn As OracleTransaction, ByVal strTable As String,
+                            ByVal aryData As Array, ByVal intMax As Integer, ByVal aryKey() As Object)
+        For i As Integer = 1 To intMax
+            fncInsertData(cnn, trn, strTable, aryData.GetValue(i), aryKey)
+        Next
+    End Sub
+
+    '店舗ごとの次の伝票番号
+    Friend Function fncNextDENP(ByVal cnn As OracleConnection, ByVal strTable As String, ByVal intKAISYA As Integer, ByVal intTENPO As Integer) As Integer
+        Return CInt(fncSelect(cnn, "SELECT NVL(MAX(DENP),0) + 1 FROM " & strTable & " WHERE KAISYA = :KAISYA AND TENPO = :TENPO",
+                              "KAISYA", intKAISYA, "TENPO", intTENPO).Rows(0)(0))
+    End Function
+
 End Module
