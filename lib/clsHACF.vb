@@ -48,17 +48,10 @@ Namespace clsHACF
 
         '発注明細の登録（１トランザクション）
         Public Function FncHACFL_Insert_Syori() As Boolean
-            Dim trn As OracleTransaction = Nothing
-            Try
-                trn = mcnnMate.BeginTransaction()
-                subInsertAll(mcnnMate, trn, "HACFL", mudtM, mintM_udt_Max, New Object() {})
-                trn.Commit()
-                Return True
-            Catch ex As Exception
-                subRollback(trn)
-                mobjcommDB.psbログ出力ERR(mstrPGMID, "HACFL INSERT", ex)
-                Return False
-            End Try
+            Return fncTransaction(mcnnMate, mobjcommDB, mstrPGMID, "HACFL INSERT",
+                Sub(trn)
+                    subInsertAll(mcnnMate, trn, "HACFL", mudtM, mintM_udt_Max, New Object() {})
+                End Sub)
         End Function
 
     End Class

@@ -79,24 +79,17 @@ Namespace clsIDOT
 
         '１伝票の登録（１トランザクション）
         Public Function FncIdotz_Insert_Syori() As Boolean
-            Dim trn As OracleTransaction = Nothing
-            Try
-                trn = mcnnMate.BeginTransaction()
-                With mudtKey
-                    '伝票番号の採番
-                    .intDENP = fncNextDENP(mcnnMate, "IDOTZM", .intKAISYA, .intTENPO)
-                    Dim aryKey() As Object = {"KAISYA", .intKAISYA, "S_DATE", .intS_DATE, "TENPO", .intTENPO, "ATEN", .intATEN, "KUBN", .intKUBN,
-                                              "DDATE", .intDDATE, "DENP", .intDENP, "TNMTNO", mintTNMTNO, "PGMID", mstrPGMID}
-                    subInsertAll(mcnnMate, trn, "IDOTZM", mudtM, mintM_udt_Max, aryKey)
-                    subInsertAll(mcnnMate, trn, "IDOTZB", mudtMB, mintMB_udt_Max, aryKey)
-                End With
-                trn.Commit()
-                Return True
-            Catch ex As Exception
-                subRollback(trn)
-                mobjcommDB.psbログ出力ERR(mstrPGMID, "IDOTZ INSERT", ex)
-                Return False
-            End Try
+            Return fncTransaction(mcnnMate, mobjcommDB, mstrPGMID, "IDOTZ INSERT",
+                Sub(trn)
+                    With mudtKey
+                        '伝票番号の採番
+                        .intDENP = fncNextDENP(mcnnMate, "IDOTZM", .intKAISYA, .intTENPO)
+                        Dim aryKey() As Object = {"KAISYA", .intKAISYA, "S_DATE", .intS_DATE, "TENPO", .intTENPO, "ATEN", .intATEN, "KUBN", .intKUBN,
+                                                  "DDATE", .intDDATE, "DENP", .intDENP, "TNMTNO", mintTNMTNO, "PGMID", mstrPGMID}
+                        subInsertAll(mcnnMate, trn, "IDOTZM", mudtM, mintM_udt_Max, aryKey)
+                        subInsertAll(mcnnMate, trn, "IDOTZB", mudtMB, mintMB_udt_Max, aryKey)
+                    End With
+                End Sub)
         End Function
 
     End Class

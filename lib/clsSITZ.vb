@@ -135,34 +135,27 @@ Namespace clsSITZ
 
         '１伝票の登録（１トランザクション）
         Public Function FncSITZ_Insert_Syori() As Boolean
-            Dim trn As OracleTransaction = Nothing
-            Try
-                trn = mcnnMate.BeginTransaction()
-                With mudtKey
-                    Dim aryKey() As Object = {"KAISYA", mintKaisya, "S_DATE", .intS_DATE, "TENPO", .intTENPO, "KUBN", .intKUBN, "SIIRE", .intSIIRE,
-                                              "DDATE", .intDDATE, "DENP", .intDENP, "TNMTNO", mintTNMTNO, "PGMID", mstrPGMID}
-                    fncInsertData(mcnnMate, trn, "SITZT", mudtT, aryKey)
-                    For i As Integer = 1 To mintM_udt_Max
-                        fncInsertData(mcnnMate, trn, "SITZM", mudtM(i), aryKey)
-                        With mudtM(i)
-                            '発注からの仕入（MATE2）：発注行の仕入数・仕入完了日を更新
-                            If .intHDenp <> 0 Then
-                                fncExecute(mcnnMate, trn, "UPDATE HACYM SET SIKOSU = NVL(SIKOSU,0) + :KOSU, SIENDDATE = GREATEST(NVL(SIENDDATE,0), :ENDDATE) " &
-                                           "WHERE KAISYA = :KAISYA AND S_DATE = :S_DATE AND TENPO = :TENPO AND SIIRE = :SIIRE AND DENP = :DENP AND GYO = :GYO",
-                                           "KOSU", .intHSIKosu, "ENDDATE", .intHSIENDDate, "KAISYA", mintKaisya, "S_DATE", .intHSDate,
-                                           "TENPO", .intHTenpo, "SIIRE", .intHSiire, "DENP", .intHDenp, "GYO", .intHGyo)
-                            End If
-                        End With
-                    Next
-                    subInsertAll(mcnnMate, trn, "SITZB", mudtMB, mintMB_udt_Max, aryKey)
-                End With
-                trn.Commit()
-                Return True
-            Catch ex As Exception
-                subRollback(trn)
-                mobjcommDB.psbログ出力ERR(mstrPGMID, "SITZ INSERT", ex)
-                Return False
-            End Try
+            Return fncTransaction(mcnnMate, mobjcommDB, mstrPGMID, "SITZ INSERT",
+                Sub(trn)
+                    With mudtKey
+                        Dim aryKey() As Object = {"KAISYA", mintKaisya, "S_DATE", .intS_DATE, "TENPO", .intTENPO, "KUBN", .intKUBN, "SIIRE", .intSIIRE,
+                                                  "DDATE", .intDDATE, "DENP", .intDENP, "TNMTNO", mintTNMTNO, "PGMID", mstrPGMID}
+                        fncInsertData(mcnnMate, trn, "SITZT", mudtT, aryKey)
+                        For i As Integer = 1 To mintM_udt_Max
+                            fncInsertData(mcnnMate, trn, "SITZM", mudtM(i), aryKey)
+                            With mudtM(i)
+                                '発注からの仕入（MATE2）：発注行の仕入数・仕入完了日を更新
+                                If .intHDenp <> 0 Then
+                                    fncExecute(mcnnMate, trn, "UPDATE HACYM SET SIKOSU = NVL(SIKOSU,0) + :KOSU, SIENDDATE = GREATEST(NVL(SIENDDATE,0), :ENDDATE) " &
+                                               "WHERE KAISYA = :KAISYA AND S_DATE = :S_DATE AND TENPO = :TENPO AND SIIRE = :SIIRE AND DENP = :DENP AND GYO = :GYO",
+                                               "KOSU", .intHSIKosu, "ENDDATE", .intHSIENDDate, "KAISYA", mintKaisya, "S_DATE", .intHSDate,
+                                               "TENPO", .intHTenpo, "SIIRE", .intHSiire, "DENP", .intHDenp, "GYO", .intHGyo)
+                                End If
+                            End With
+                        Next
+                        subInsertAll(mcnnMate, trn, "SITZB", mudtMB, mintMB_udt_Max, aryKey)
+                    End With
+                End Sub)
         End Function
 
     End Class

@@ -77,24 +77,17 @@ Namespace clsTNAT
 
         '１伝票の登録（１トランザクション）
         Public Function FncTNATZ_Insert_Syori() As Boolean
-            Dim trn As OracleTransaction = Nothing
-            Try
-                trn = mcnnMate.BeginTransaction()
-                With mudtKey
-                    '伝票番号の採番
-                    .intDENP = fncNextDENP(mcnnMate, "TNATZM", .intKAISYA, .intTENPO)
-                    Dim aryKey() As Object = {"KAISYA", .intKAISYA, "TENPO", .intTENPO, "HTNO", .intHTNO, "DENP", .intDENP, "KUBN", .intKUBN,
-                                              "TNMTNO", mintTNMTNO, "PGMID", mstrPGMID}
-                    subInsertAll(mcnnMate, trn, "TNATZM", mudtM, mintM_udt_Max, aryKey)
-                    subInsertAll(mcnnMate, trn, "TNATZB", mudtMB, mintMB_udt_Max, aryKey)
-                End With
-                trn.Commit()
-                Return True
-            Catch ex As Exception
-                subRollback(trn)
-                mobjcommDB.psbログ出力ERR(mstrPGMID, "TNATZ INSERT", ex)
-                Return False
-            End Try
+            Return fncTransaction(mcnnMate, mobjcommDB, mstrPGMID, "TNATZ INSERT",
+                Sub(trn)
+                    With mudtKey
+                        '伝票番号の採番
+                        .intDENP = fncNextDENP(mcnnMate, "TNATZM", .intKAISYA, .intTENPO)
+                        Dim aryKey() As Object = {"KAISYA", .intKAISYA, "TENPO", .intTENPO, "HTNO", .intHTNO, "DENP", .intDENP, "KUBN", .intKUBN,
+                                                  "TNMTNO", mintTNMTNO, "PGMID", mstrPGMID}
+                        subInsertAll(mcnnMate, trn, "TNATZM", mudtM, mintM_udt_Max, aryKey)
+                        subInsertAll(mcnnMate, trn, "TNATZB", mudtMB, mintMB_udt_Max, aryKey)
+                    End With
+                End Sub)
         End Function
 
     End Class

@@ -136,27 +136,20 @@ Namespace clsURTZ
 
         '１伝票の登録（１トランザクション）
         Public Function FncURTZ_Insert_Syori() As Boolean
-            Dim trn As OracleTransaction = Nothing
-            Try
-                trn = mcnnMate.BeginTransaction()
-                With mudtKey
-                    Dim aryKey() As Object = {"KAISYA", mintKaisya, "S_DATE", .intS_DATE, "TENPO", .intTENPO, "REGNO", .intREGNO, "KUBN", .intKUBN,
-                                              "KYAKU", .lngKYAKU, "DDATE", .intDDATE, "DENP", .intDENP}
-                    subInsertAll(mcnnMate, trn, "URTZM", mudtM, mintM_udt_Max, aryKey)
-                    subInsertAll(mcnnMate, trn, "URTZB", mudtMB, mintMB_udt_Max, aryKey)
-                    Dim lstT As New List(Of Object)(aryKey)
-                    lstT.AddRange(New Object() {"CCD", .lngCCD, "SETDATE", CInt(Format(Today, "yyyyMMdd")), "HENDATE", 0, "DELDATE", 0,
-                                                "KOSDATE", CInt(Format(Today, "yyyyMMdd")), "KOSTIME", CInt(Format(Now, "HHmmss")),
-                                                "TNMTNO", mintTNMTNO, "PGMID", mstrPGMID})
-                    subInsertAll(mcnnMate, trn, "URTZT", mudtT, mintT_udt_Max, lstT.ToArray())
-                End With
-                trn.Commit()
-                Return True
-            Catch ex As Exception
-                subRollback(trn)
-                mobjcommDB.psbログ出力ERR(mstrPGMID, "URTZ INSERT", ex)
-                Return False
-            End Try
+            Return fncTransaction(mcnnMate, mobjcommDB, mstrPGMID, "URTZ INSERT",
+                Sub(trn)
+                    With mudtKey
+                        Dim aryKey() As Object = {"KAISYA", mintKaisya, "S_DATE", .intS_DATE, "TENPO", .intTENPO, "REGNO", .intREGNO, "KUBN", .intKUBN,
+                                                  "KYAKU", .lngKYAKU, "DDATE", .intDDATE, "DENP", .intDENP}
+                        subInsertAll(mcnnMate, trn, "URTZM", mudtM, mintM_udt_Max, aryKey)
+                        subInsertAll(mcnnMate, trn, "URTZB", mudtMB, mintMB_udt_Max, aryKey)
+                        Dim lstT As New List(Of Object)(aryKey)
+                        lstT.AddRange(New Object() {"CCD", .lngCCD, "SETDATE", CInt(Format(Today, "yyyyMMdd")), "HENDATE", 0, "DELDATE", 0,
+                                                    "KOSDATE", CInt(Format(Today, "yyyyMMdd")), "KOSTIME", CInt(Format(Now, "HHmmss")),
+                                                    "TNMTNO", mintTNMTNO, "PGMID", mstrPGMID})
+                        subInsertAll(mcnnMate, trn, "URTZT", mudtT, mintT_udt_Max, lstT.ToArray())
+                    End With
+                End Sub)
         End Function
 
     End Class

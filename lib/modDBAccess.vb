@@ -39,13 +39,25 @@ Friend Module modDBAccess
         Next
     End Sub
 
-    'ロールバック（接続が切れている時の例外は無視）
-    Friend Sub subRollback(ByVal trn As OracleTransaction)
+    '１トランザクションで実行。コミットできたら True、失敗はロールバックしてログに書き False
+    Friend Function fncTransaction(ByVal cnn As OracleConnection, ByVal objCommDB As clsCommDB.mclsCommDB, ByVal strPGMID As String,
+                                   ByVal strWhat As String, ByVal subWork As Action(Of OracleTransaction)) As Boolean
+        Dim trn As OracleTransaction = Nothing
         Try
-            If trn IsNot Nothing Then trn.Rollback()
-        Catch
+            trn = cnn.BeginTransaction()
+            subWork(trn)
+            trn.Commit()
+            Return True
+        Catch ex As Exception
+            Try
+                If trn IsNot Nothing Then trn.Rollback()
+            Catch
+                '接続が切れている時のロールバックの例外は無視
+            End Try
+            objCommDB.psbログ出力ERR(strPGMID, strWhat, ex)
+            Return False
         End Try
-    End Sub
+    End Function
 
     '行の値を構造体へ。行に無い列のフィールドはそのまま
     Friend Sub subRowToData(Of T As Structure)(ByVal dr As DataRow, ByRef udtData As T)

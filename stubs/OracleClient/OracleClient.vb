@@ -14,9 +14,6 @@ Namespace System.Data.OracleClient
         Friend mcnn As New MySqlConnection
         Friend mtrnActive As OracleTransaction
 
-        Public Sub New()
-        End Sub
-
         Public Sub New(ByVal strConnectionString As String)
             ConnectionString = strConnectionString
         End Sub
@@ -90,10 +87,6 @@ Namespace System.Data.OracleClient
         ''' <summary>Name with or without the leading colon.</summary>
         Public Sub AddWithValue(ByVal strName As String, ByVal objValue As Object)
             mlst.Add(New KeyValuePair(Of String, Object)(strName.TrimStart(":"c), If(objValue, DBNull.Value)))
-        End Sub
-
-        Public Sub Clear()
-            mlst.Clear()
         End Sub
     End Class
 
