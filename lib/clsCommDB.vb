@@ -53,7 +53,7 @@ Namespace clsCommDB
 
         Public mstrPATH As String = ""
         Public Xml初期設定 As CommonIni
-        Public mcnnMate As OracleConnection
+        Public mcnnMate As New OracleConnection("")  '開く前から在る。接続文字列は pfcDBOpen で渡す
 
         Public mintSYSDATE As Integer           'yyyyMMdd
         Public mintSYSDATE_Time As Integer      'HHmmss
@@ -84,7 +84,7 @@ Namespace clsCommDB
         'データベース接続
         Public Function pfcDBOpen() As Boolean
             Try
-                mcnnMate = New OracleConnection(Xml初期設定.Xmlオラクル)
+                mcnnMate.ConnectionString = Xml初期設定.Xmlオラクル
                 mcnnMate.Open()
                 Return True
             Catch ex As Exception

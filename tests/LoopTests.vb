@@ -65,4 +65,14 @@ Public Class LoopTests
         Assert.Null(gobjCommDB)
     End Sub
 
+    <Fact>
+    Public Sub ClosePathBeforeTheDatabaseIsOpened()
+        '設定エラーで Load から閉じる時：共通クラスは開かれていない
+        gobjCommDB = New clsCommDB.mclsCommDB
+        Assert.True(fncStartMain())
+        fncCall(mfrm, "MT0103_FormClosed", mfrm, New FormClosedEventArgs(CloseReason.UserClosing))
+        Assert.Contains("AppQuit", File.ReadAllText(Path.Combine(fncHandyDir(), "Handy.Log")))
+        Assert.Null(gobjCommDB)
+    End Sub
+
 End Class

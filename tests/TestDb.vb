@@ -16,6 +16,12 @@ Friend Module TestDb
         End If
     End Sub
 
+    ''' <summary>fncInitDB on the open connection again: closed first, as the program opens it only once.</summary>
+    Friend Function fncInitDBAgain() As String
+        gobjCommDB.mcnnMate.Close()
+        Return fncInitDB()
+    End Function
+
     Friend Function fncExec(ByVal strSQL As String) As Integer
         subStart()
         Using cmd As New OracleCommand(strSQL, gobjCommDB.mcnnMate)
