@@ -886,7 +886,7 @@ Public Class frmMT0103
 
             gobjHACY.mudtKey.intTENPO = intTen向先
             gobjHACY.mudtKey.intKUBN = 1
-            gobjHACY.mudtKey.intSIIRE = CInt(strRowData(9))
+            gobjHACY.mudtKey.intSIIRE = If(IsNumeric(strRowData(9)), CInt(strRowData(9)), 0)
             blnRet = gobjHACY.FncFindJAN(CLng(strRowData(4)))
             If blnRet = False Or gobjHACY.mintM_Raed_Max = 0 Then
                 strBikou += "　／発注未登録 又は 仕入完了"
