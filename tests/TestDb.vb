@@ -9,7 +9,7 @@ Friend Module TestDb
     Friend ReadOnly strAppDir As String = System.Windows.Forms.Application.StartupPath
 
     Friend Sub subStart()
-        If gobjCommDB Is Nothing OrElse gobjCommDB.mcnnMate Is Nothing OrElse gobjCommDB.mcnnMate.State <> ConnectionState.Open Then
+        If gobjCommDB Is Nothing OrElse gobjCommDB.mcnnMate.State <> ConnectionState.Open Then
             gobjCommDB = New clsCommDB.mclsCommDB
             Assert.True(fncStartMain())
             Assert.Equal("", fncInitDB())
