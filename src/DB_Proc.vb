@@ -351,13 +351,11 @@ Module mod仕入
 					.intchkDelete = 0
 					
 				End With
+				
+				mlstBara.Add(udt仕入MB)
 			Else
 				'該当取引先がないケースは、エラーとして処理したいが、台帳をあわせる必要により
 			End If
-			
-			' Appended even when the component product is not found, so mlstBara holds one row per
-			' set-master row.
-			mlstBara.Add(udt仕入MB)
 			
 		Next 
 		

@@ -534,10 +534,9 @@ Friend Module mod返品
                 End If
                 udtMB.intchkDelete = 0
 
+                mlstBara.Add(udtMB)
+
             End If
-
-
-            mlstBara.Add(udtMB)
 
         Next
 

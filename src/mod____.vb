@@ -271,8 +271,8 @@ Module mod売上共通
                 udtMB.intZKOSIN = 0
 
                 udtMB.intchkDelete = 0
+                lstBara.Add(udtMB)
             End If
-            lstBara.Add(udtMB)
         Next
 
         Return intAryMax

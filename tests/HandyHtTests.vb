@@ -63,10 +63,12 @@ Public Class HandyHtTests
     <Fact>
     Public Sub PurchaseMate1()
         subLoad(L("21", 1, "123", 4901234567894, 5, "000500"), L("21", 1, "123", 4900000000035, 1, "000500"),
-                L("21", 1, "124", 4901234567894, 2))
-        Assert.Equal({"123 1 500 6 1500 500 1000 50", "124 1 500 2 200 200 0 20"},
+                L("21", 1, "124", 4901234567894, 2), L("21", 1, "125", 4900000000011, 1, "000500"))
+        Assert.Equal({"123 1 500 6 1500 500 1000 50", "124 1 500 2 200 200 0 20", "125 1 500 1 300 300 0 30"},
                      fncTexts("SELECT DENP, KUBN, SIIRE, TKOSU, TDKEI, SZEI_TAISYO_D, HZEI_TAISYO_D, TAXKIN FROM SITZT ORDER BY DENP"))
-        Assert.Equal(3, CInt(fncScalar("SELECT COUNT(*) FROM SITZM")))
+        Assert.Equal(4, CInt(fncScalar("SELECT COUNT(*) FROM SITZM")))
+        '商品マスタに無い部品の行は作らない
+        Assert.Equal({"125 4900000000028 2"}, fncTexts("SELECT DENP, JAN, KOSU FROM SITZB"))
     End Sub
 
     <Fact>
@@ -85,11 +87,13 @@ Public Class HandyHtTests
 
     <Fact>
     Public Sub ReturnMate1AndMate2()
-        subLoad(L("50", 1, "77", 4901234567894, 1, "000500"))
+        subLoad(L("50", 1, "77", 4901234567894, 1, "000500"), L("50", 1, "79", 4900000000011, 1, "000500"))
         gintIniMATE = 2
         subLoad(L("50", 1, "78", 4901234567894, 2, "000500"))
-        Assert.Equal({"77 2 100   ", "78 2 200 H-1 石鹸 赤"},
+        Assert.Equal({"77 2 100   ", "78 2 200 H-1 石鹸 赤", "79 2 300   "},
                      fncTexts("SELECT T.DENP, T.KUBN, T.TDKEI, M.HINBAN, M.NAME, M.COLONAME FROM SITZT T JOIN SITZM M ON M.DENP = T.DENP ORDER BY T.DENP"))
+        '商品マスタに無い部品の行は作らない
+        Assert.Equal({"79 4900000000028 2"}, fncTexts("SELECT DENP, JAN, KOSU FROM SITZB"))
     End Sub
 
     <Fact>

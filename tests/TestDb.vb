@@ -71,7 +71,9 @@ Friend Module TestDb
                 "(1, 1, 4900000000028, '部品', 10, 500, 0, 0, 0, 150, 162, 250, 270, 'P-1', 0, 0, 7), " &
                 "(1, 1, 4900000000035, '経費品', 20, 500, 0, 9, 0, 1000, 1080, 1500, 1620, 'K-1', 0, 0, 7), " &
                 "(1, 0, 4909999999991, '共通品', 10, 500, 0, 0, 0, 50, 54, 80, 86, 'C-1', 0, 0, 7)")
-        fncExec("INSERT INTO SETMF (KAISYA, TENPO, CD, GYO, JAN, KOSU, DKIN, DKINS, UKIN, UKINS) VALUES (1, 1, 4900000000011, 1, 4900000000028, 2, 150, 162, 250, 270)")
+        'セットの２番目の部品は商品マスタに無い
+        fncExec("INSERT INTO SETMF (KAISYA, TENPO, CD, GYO, JAN, KOSU, DKIN, DKINS, UKIN, UKINS) VALUES (1, 1, 4900000000011, 1, 4900000000028, 2, 150, 162, 250, 270), " &
+                "(1, 1, 4900000000011, 2, 4900000000097, 1, 10, 11, 20, 22)")
         fncExec("INSERT INTO SNAME (KAISYA, MAIN, SUB, NM) VALUES (1, 8, 3, '赤')")
     End Sub
 
