@@ -88,7 +88,7 @@ Module mod売上Pos
 
         With gobjURTZ
             .mintTNMTNO = gintIni端末
-            .mlngTANTO = gobjURTZ.mudtT(0).lngTANTO
+            .mlngTANTO = gobjURTZ.mudtT(1).lngTANTO
             .mintKaisya = gintIni会社
             .mstrPGMID = gstrPGMID
             .mintM_udt_Max = gobjURTZ.mudtM.Length - 1

@@ -384,7 +384,7 @@ Module mod売上共通
         '出力クラスの設定
         With gobjURTZ
             .mintTNMTNO = gintIni端末
-            .mlngTANTO = gobjURTZ.mudtT(lstT.Count - 1).lngTANTO
+            .mlngTANTO = gobjURTZ.mudtT(lstT.Count).lngTANTO
             .mintKaisya = gintIni会社
             .mstrPGMID = gstrPGMID
             '最大数 = UBound

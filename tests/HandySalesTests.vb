@@ -61,6 +61,14 @@ Public Class HandySalesTests
     End Sub
 
     <Fact>
+    Public Sub SlipWithoutTotalLineDoesNotStopTheFile()
+        subLoad("1UriSend.dat", M60(1, 1, 4901234567894, 1, 216), M60(2, 1, 4901234567894, 1, 216), T61(2, 216, 216, 216, 0, 0, "1"))
+        Assert.Contains("合計行なしで異なる伝票番号の明細行となる", File.ReadAllText(Path.Combine(fncHandyDir(), "Handy.Log")))
+        Assert.Equal({"2"}, fncTexts("SELECT DISTINCT DENP FROM URTZT"))
+        Assert.Equal("○売上 書込成功。", mfrm.lblUriResult.Text)
+    End Sub
+
+    <Fact>
     Public Sub DiscountSharesAddUpToTheDiscount()
         subLoad("1UriSend.dat", M60(1, 1, 4901234567894, 1, 100), M60(1, 2, 4901234567894, 1, 100), M60(1, 3, 4901234567894, 1, 100),
                 T61(1, 0, 0, 0, 0, 100, "0"), T61(1, 300, 300, 200, 0, 0, "1"))
