@@ -221,9 +221,9 @@ Module modToDB
 			Else
 				'新形式→元形式
 				If strLine.Substring(0, 1) = "A" Or strLine.Substring(0, 1) = "B" Then
-					' Only lines starting with "A" or "B" are kept, unchanged; all others, such as
-					' "C" records, are dropped.
-					PrintLine(intFileNum_OUT, strLine)
+					' Only lines starting with "A" or "B" are kept, without the flag character; all
+					' others, such as "C" records, are dropped.
+					PrintLine(intFileNum_OUT, strLine.Substring(1))
 				End If
 			End If
 		Loop

@@ -52,10 +52,10 @@ Public Class HandyHtRuleTests
         Assert.Equal({"A" & strLine, "A" & strLine}, File.ReadAllLines(strAll))
         Assert.True(File.Exists(Path.Combine(fncHandyDir(), "10.1.1.191", "Data_Bak", "oldHT.dat")))
 
-        '読込後：A・B の行だけが HtALL.dat に残る
+        '読込後：A・B の行だけが元形式で HtALL.dat に残る
         File.WriteAllLines(strAll, {"A" & strLine, "B" & strLine, "C" & strLine, "E" & strLine})
         subReMakeToNewFormat(False, strAll)
-        Assert.Equal({"A" & strLine, "B" & strLine}, File.ReadAllLines(strAll))
+        Assert.Equal({strLine, strLine}, File.ReadAllLines(strAll))
 
         '幅の違う行のファイルは読み込まずに Data_Bak へ
         Dim strBad As String = fncWrite("badHT.dat", strLine, strLine.Substring(1))
