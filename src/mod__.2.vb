@@ -15,7 +15,7 @@ Module mod発注
         Dim i As Integer
         Dim intRet As Integer
         Dim int仮発注区分 As Integer
-        Dim lng入力納品日 As Long = strRowData(3)
+        Dim lng入力納品日 As Long = If(IsNumeric(strRowData(3)), CLng(strRowData(3)), 0)
 
         intRet = -1
 
