@@ -14,6 +14,7 @@ Module mod売上共通
                                      ByVal lstM As List(Of clsURTZ.ClsURTZ.Data_M)) As Boolean
 
         Dim blnRet As Boolean
+        Dim blnName As Boolean
         Dim lngJAN As Long
         Dim udtM As clsURTZ.ClsURTZ.Data_M
         udtM = New clsURTZ.ClsURTZ.Data_M
@@ -142,8 +143,8 @@ Module mod売上共通
 
             End With
 
-            blnRet = gobjSName.fncSname_Check
-            If blnRet = True Then
+            blnName = gobjSName.fncSname_Check
+            If blnName = True Then
                 ' The colour name is read from gdtbCOLOR only when the code exists in the
                 ' other-names master with main code 8.
                 udtM.strCOLONAME = fncGetNM_MyTable(gdtbCOLOR, udtM.intCOLONO)
@@ -156,8 +157,8 @@ Module mod売上共通
             gobjBumon.mudtBUMON(0).mintKAISYA = gintIni会社
             gobjBumon.mudtBUMON(0).mintCD = CInt(strFields(10))
 
-            blnRet = gobjBumon.fnc部門_get
-            If blnRet = True Then
+            blnName = gobjBumon.fnc部門_get
+            If blnName = True Then
                 udtM.strSIZENAME = fncGetSIZE_NM(gobjBumon.mudtBUMON(0).mintSIZEKUBN, udtM.intSIZENO, 0)
             End If 'add end 2004/06/18
         End If
@@ -166,9 +167,8 @@ Module mod売上共通
 
         lstM.Add(udtM)
 
-        ' blnRet is overwritten by each lookup, so the result is the last lookup only. When
-        ' gintIniMATE is not 1, that is the department lookup for the size name, and a failed
-        ' product lookup is not reported. The line is added to lstM whatever the result.
+        ' The result is the product lookup, or the department lookup for a JAN of 0; the colour
+        ' and size name lookups do not change it. The line is added to lstM whatever the result.
         Return blnRet
     End Function
 
