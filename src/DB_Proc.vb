@@ -1,10 +1,6 @@
 Option Strict Off
 Option Explicit On
 
-Imports clsCommDB.clsCommDB.OraDBClass
-Imports MT0103.modToDB
-
-
 ''' <summary>
 ''' Builds one purchase slip at a time: details in mlstM, set components in mlstBara, source record
 ''' numbers in mlstRecNum, and totals in gobjSITZ.mudtT.

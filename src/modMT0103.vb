@@ -1,6 +1,3 @@
-Imports MT0103.modMT0103
-Imports MT0103.modMyMF_IndexGet
-
 '============================================================================
 '	Class		: modMT0103
 '	Content		: モジュール

@@ -1,7 +1,3 @@
-Imports MT0103.modMT0103
-Imports MT0103.modMyMF_IndexGet
-
-
 Module modMT0103MyTool
     ''' <summary>
     ''' Converts a tax-exclusive amount to tax-inclusive at the rate of department intBumon, rounded

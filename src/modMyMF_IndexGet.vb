@@ -1,5 +1,3 @@
-Imports MT0103.modMT0103
-
 Module modMyMF_IndexGet
 
     'マスター取得

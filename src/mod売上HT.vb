@@ -1,5 +1,3 @@
-Imports MT0103.mod売上共通
-
 ''' <summary>
 ''' Module-level work lists hold the details, loose-item details and total records of the slip being
 ''' built. Every routine here shares them, so calls must not overlap.

@@ -1,5 +1,3 @@
-Imports MT0103.mod売上共通
-
 ''' <summary>
 ''' Comma-separated import with its own work lists, kept apart from those in mod売上HT.
 ''' </summary>

@@ -1,6 +1,5 @@
 Option Strict Off
 
-Imports System.Data
 Imports System.Data.OracleClient
 Module mod売上共通
 
