@@ -43,8 +43,8 @@ Module mod仕入
 		
 		intRet = 0
 		
-		If IsNumeric(strRowData(9)) Then
-			intSIRCD = CType(strRowData(9), Integer)
+		If IsNumeric(strRowData(HtFldNum.仕入)) Then
+			intSIRCD = CType(strRowData(HtFldNum.仕入), Integer)
 		End If
 		
 		' A blank, non-numeric or zero supplier code falls back to the product's supplier.
@@ -53,7 +53,7 @@ Module mod仕入
 		End If
 		
 		' Kind "50" gives slip class 2; every other kind gives 1.
-		If strRowData(0) = "50" Then
+		If strRowData(HtFldNum.区分) = "50" Then
 			intDENP1 = 2
 		End If
 		
@@ -101,16 +101,16 @@ Module mod仕入
 		
 		'KEY
 		mudtKey.intS_DATE = gintPC処理日
-		mudtKey.intTENPO = CType(strRowData(1), Integer)
+		mudtKey.intTENPO = CType(strRowData(HtFldNum.店番), Integer)
 		mudtKey.intKUBN = intDENP1
 		mudtKey.intSIIRE = intSIRCD
 		' "240315" becomes 20240315.
-		mudtKey.intDDATE = CType("20" & strRowData(6), Integer)
-		mudtKey.intDENP = CType(strRowData(3), Integer)
+		mudtKey.intDDATE = CType("20" & strRowData(HtFldNum.日付), Integer)
+		mudtKey.intDENP = CType(strRowData(HtFldNum.汎用), Integer)
 		
 		
 		'<担当者>
-		gobjSITZ.mlngTANTO = CLng(strRowData(8))
+		gobjSITZ.mlngTANTO = CLng(strRowData(HtFldNum.担当))
 		
 		'主　汎用 ※
 		udt仕入M.intLine = mlstM.Count + 1
@@ -146,7 +146,7 @@ Module mod仕入
 		udt仕入M.intTAXKUBN = udtSYOHN.mintSIRTAX
 		
 		'<個数>
-		udt仕入M.decKOSU = CType(strRowData(5), Decimal)
+		udt仕入M.decKOSU = CType(strRowData(HtFldNum.数量), Decimal)
 		
 		'データをセットする
 		'<代価>

@@ -37,10 +37,10 @@ Friend Module mod移動
         intNDATE = 0
         ' Field 3 holds two four-digit store codes. The first four digits go to intTENPO and the
         ' next four to intATEN, so "00120034" gives 12 and 34.
-        intTEN = CType(strRowData(3).Substring(0, 4), Integer)
-        intTEN2 = CType(strRowData(3).Substring(4, 4), Integer)
+        intTEN = CType(strRowData(HtFldNum.汎用).Substring(0, 4), Integer)
+        intTEN2 = CType(strRowData(HtFldNum.汎用).Substring(4, 4), Integer)
 
-        If strRowData(0) = "40" Then
+        If strRowData(HtFldNum.区分) = "40" Then
             intKUBN = 1
         Else
             intKUBN = 1
@@ -55,16 +55,16 @@ Friend Module mod移動
         ' The key is rebuilt from every row, so the values from the last row added before the
         ' insert are the ones saved. A six-digit field becomes eight digits here, for example
         ' "YYMMDD" becomes 20YYMMDD.
-        mudtKey.intDDATE = CType("20" & strRowData(6), Integer)
+        mudtKey.intDDATE = CType("20" & strRowData(HtFldNum.日付), Integer)
         mudtKey.intDENP = 0
-        gobjIDOTZ.mlngTANTO = CType(strRowData(8), Long)
+        gobjIDOTZ.mlngTANTO = CType(strRowData(HtFldNum.担当), Long)
 
         ' Line numbers start at 1, which matches the slip arrays being filled from index 1.
         udtM.intLine = mlstM.Count + 1
         udtM.intMKUBN = udtSYOHN.mintSETKUB
         udtM.intGYO = int行番号
         udtM.intBGYO = 0
-        udtM.lngTANTO = CType(strRowData(8), Long)
+        udtM.lngTANTO = CType(strRowData(HtFldNum.担当), Long)
         udtM.intSIIRE = udtSYOHN.mintSIIRE
         udtM.intMAKER = udtSYOHN.mintMAKER
         udtM.intBUMON = udtSYOHN.mintBUMON
@@ -72,7 +72,7 @@ Friend Module mod移動
         udtM.lngJAN = udtSYOHN.mlngCD
         udtM.intITAK = udtSYOHN.mintITAK
         udtM.intTAXKUBN = udtSYOHN.mintSIRTAX
-        udtM.decKOSU = CType(strRowData(5), Decimal)
+        udtM.decKOSU = CType(strRowData(HtFldNum.数量), Decimal)
         udtM.decDKIN = udtSYOHN.mdecDKIN
         udtM.decDKINS = udtSYOHN.mdecDKINS
         udtM.decUKIN = udtSYOHN.mdecUKIN
@@ -340,8 +340,8 @@ Friend Module mod返品
 
         ' The supplier comes from field 9 when that field is numeric and nonzero. Otherwise the
         ' product's own supplier is used.
-        If IsNumeric(strRowData(9)) Then
-            intSIIRE = CType(strRowData(9), Integer)
+        If IsNumeric(strRowData(HtFldNum.仕入)) Then
+            intSIIRE = CType(strRowData(HtFldNum.仕入), Integer)
         End If
 
         If intSIIRE = 0 Then
@@ -349,7 +349,7 @@ Friend Module mod返品
         End If
 
         ' Row type "50" sets kind 2, and every other type sets kind 1.
-        If strRowData(0) = "50" Then
+        If strRowData(HtFldNum.区分) = "50" Then
             intKUBN = 2
         Else
             intKUBN = 1
@@ -387,14 +387,14 @@ Friend Module mod返品
             .intS_DATE = gintPC処理日
             ' The store and slip number are overwritten on each row, so the last row's values go
             ' into the saved key.
-            .intTENPO = CInt(strRowData(1))
+            .intTENPO = CInt(strRowData(HtFldNum.店番))
             .intKUBN = intKUBN
 
             .intSIIRE = intSIIRE
-            .intDDATE = CType("20" & strRowData(6), Integer)
-            .intDENP = CInt(strRowData(3))
+            .intDDATE = CType("20" & strRowData(HtFldNum.日付), Integer)
+            .intDENP = CInt(strRowData(HtFldNum.汎用))
         End With
-        gobjSITZ.mlngTANTO = CType(strRowData(8), Long)
+        gobjSITZ.mlngTANTO = CType(strRowData(HtFldNum.担当), Long)
 
 
         udtM.intLine = mlstM.Count + 1
@@ -408,7 +408,7 @@ Friend Module mod返品
         udtM.intHAHOU = gobjSIIRE.mudtSIIRE(0).mintHAHOU
         udtM.intITAK = udtSYOHN.mintITAK
         udtM.intTAXKUBN = udtSYOHN.mintSIRTAX
-        udtM.decKOSU = CType(strRowData(5), Decimal)
+        udtM.decKOSU = CType(strRowData(HtFldNum.数量), Decimal)
         udtM.decDKIN = udtSYOHN.mdecDKIN
         udtM.decDKINS = udtSYOHN.mdecDKINS
         udtM.decUKIN = udtSYOHN.mdecUKIN

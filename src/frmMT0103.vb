@@ -637,44 +637,44 @@ Public Class frmMT0103
 
         ' Classes 10 and 11 count as one stocktake group, so switching between them alone is not a
         ' break.
-        If strRowData(0) <> strPrev区分 Then
-            If strRowData(0) = "10" AndAlso strPrev区分 = "11" Then
+        If strRowData(HtFldNum.区分) <> strPrev区分 Then
+            If strRowData(HtFldNum.区分) = "10" AndAlso strPrev区分 = "11" Then
                 'nop
-            ElseIf strRowData(0) = "11" AndAlso strPrev区分 = "10" Then
+            ElseIf strRowData(HtFldNum.区分) = "11" AndAlso strPrev区分 = "10" Then
                 'nop
             Else
                 blnCheck = True
             End If
         End If
-        If strRowData(1) <> strPrev店番 Then
+        If strRowData(HtFldNum.店番) <> strPrev店番 Then
             blnCheck = True
         End If
-        If strRowData(2) <> strPrev号機 Then
+        If strRowData(HtFldNum.号機) <> strPrev号機 Then
             blnCheck = True
         End If
-        If strRowData(3) <> strPrev汎用 Then
+        If strRowData(HtFldNum.汎用) <> strPrev汎用 Then
             '行ｶｳﾝﾀｰの時もある。
-            If strRowData(0) = "10" Or strRowData(0) = "11" Then
+            If strRowData(HtFldNum.区分) = "10" Or strRowData(HtFldNum.区分) = "11" Then
                 'nop
             Else
                 blnCheck = True
             End If
         End If
-        If strRowData(6) <> strPrev処理日 Then
+        If strRowData(HtFldNum.日付) <> strPrev処理日 Then
             blnCheck = True
         End If
-        If strRowData(8) <> strPrev担当者 Then
+        If strRowData(HtFldNum.担当) <> strPrev担当者 Then
             blnCheck = True
         End If
 
         ' The previous values are updated on every call, also for rows that fncSet_WriteData later
         ' rejects.
-        strPrev区分 = strRowData(0)
-        strPrev店番 = strRowData(1)
-        strPrev号機 = strRowData(2)
-        strPrev汎用 = strRowData(3)
-        strPrev処理日 = strRowData(6)
-        strPrev担当者 = strRowData(8)
+        strPrev区分 = strRowData(HtFldNum.区分)
+        strPrev店番 = strRowData(HtFldNum.店番)
+        strPrev号機 = strRowData(HtFldNum.号機)
+        strPrev汎用 = strRowData(HtFldNum.汎用)
+        strPrev処理日 = strRowData(HtFldNum.日付)
+        strPrev担当者 = strRowData(HtFldNum.担当)
 
         Return blnCheck
 
@@ -726,25 +726,25 @@ Public Class frmMT0103
         ' Handy.xml widths. With a 区分 width of 2 and a 店番 width of 4, 区分 is characters 1-2 and 店番
         ' is characters 3-6. The record length set in fncToDBfromHT leaves room for all of them.
         i = 1   '先頭はﾌﾗｸﾞ桁なので
-        strRowData(0) = str1Line.Substring(i, CInt(gudtMyIni.Xml桁数_区分))
+        strRowData(HtFldNum.区分) = str1Line.Substring(i, CInt(gudtMyIni.Xml桁数_区分))
         i += CInt(gudtMyIni.Xml桁数_区分)
-        strRowData(1) = str1Line.Substring(i, CInt(gudtMyIni.Xml桁数_店番))
+        strRowData(HtFldNum.店番) = str1Line.Substring(i, CInt(gudtMyIni.Xml桁数_店番))
         i += CInt(gudtMyIni.Xml桁数_店番)
-        strRowData(2) = str1Line.Substring(i, CInt(gudtMyIni.Xml桁数_号機))
+        strRowData(HtFldNum.号機) = str1Line.Substring(i, CInt(gudtMyIni.Xml桁数_号機))
         i += CInt(gudtMyIni.Xml桁数_号機)
-        strRowData(3) = str1Line.Substring(i, CInt(gudtMyIni.Xml桁数_汎用))
+        strRowData(HtFldNum.汎用) = str1Line.Substring(i, CInt(gudtMyIni.Xml桁数_汎用))
         i += CInt(gudtMyIni.Xml桁数_汎用)
-        strRowData(4) = str1Line.Substring(i, CInt(gudtMyIni.Xml桁数_JAN))
+        strRowData(HtFldNum.商品) = str1Line.Substring(i, CInt(gudtMyIni.Xml桁数_JAN))
         i += CInt(gudtMyIni.Xml桁数_JAN)
-        strRowData(5) = str1Line.Substring(i, CInt(gudtMyIni.Xml桁数_数量))
+        strRowData(HtFldNum.数量) = str1Line.Substring(i, CInt(gudtMyIni.Xml桁数_数量))
         i += CInt(gudtMyIni.Xml桁数_数量)
-        strRowData(6) = str1Line.Substring(i, CInt(gudtMyIni.Xml桁数_日付))
+        strRowData(HtFldNum.日付) = str1Line.Substring(i, CInt(gudtMyIni.Xml桁数_日付))
         i += CInt(gudtMyIni.Xml桁数_日付)
-        strRowData(7) = str1Line.Substring(i, CInt(gudtMyIni.Xml桁数_時刻))
+        strRowData(HtFldNum.時刻) = str1Line.Substring(i, CInt(gudtMyIni.Xml桁数_時刻))
         i += CInt(gudtMyIni.Xml桁数_時刻)
-        strRowData(8) = str1Line.Substring(i, CInt(gudtMyIni.Xml桁数_担当))
+        strRowData(HtFldNum.担当) = str1Line.Substring(i, CInt(gudtMyIni.Xml桁数_担当))
         i += CInt(gudtMyIni.Xml桁数_担当)
-        strRowData(9) = str1Line.Substring(i, CInt(gudtMyIni.Xml桁数_仕入先))
+        strRowData(HtFldNum.仕入) = str1Line.Substring(i, CInt(gudtMyIni.Xml桁数_仕入先))
 
     End Sub
     '目的
@@ -759,7 +759,7 @@ Public Class frmMT0103
         Dim blnRet As Boolean
         Dim str区分 As String
 
-        str区分 = strRowData(0)
+        str区分 = strRowData(HtFldNum.区分)
 
         ' Any change of the key fields closes every open slip at once, whatever the class of the
         ' new row.
@@ -771,7 +771,7 @@ Public Class frmMT0103
             If str区分 = "21" Or str区分 = "22" Then
                 ' Purchases are split by the slip number in the 汎用 field. mint前回仕入伝票 holds the
                 ' number of the last purchase row added.
-                If CInt(strRowData(3)) <> mint前回仕入伝票 Then
+                If CInt(strRowData(HtFldNum.汎用)) <> mint前回仕入伝票 Then
                     '仕入伝票 未insertを登録
                     If gintIniMATE = 1 Then
                         blnRet = fnc仕入_1伝票_Insert()
@@ -785,7 +785,7 @@ Public Class frmMT0103
 
         If mint返品Count > 0 Then
             If str区分 = "50" Then
-                If CInt(strRowData(3)) <> mint前回返品伝票 Then
+                If CInt(strRowData(HtFldNum.汎用)) <> mint前回返品伝票 Then
                     '返品伝票 未insertを登録
                     If gintIniMATE = 1 Then
                         blnRet = fnc返品_1伝票_Insert()
@@ -840,7 +840,7 @@ Public Class frmMT0103
             Return -2
         End If
 
-        strWork = strRowData(0)
+        strWork = strRowData(HtFldNum.区分)
 
         i10枚目 = 0
         ii = 0
@@ -853,16 +853,16 @@ Public Class frmMT0103
         ' characters are the issuing shop checked here, and the next four are the receiving shop
         ' checked below. "00120034" moves stock from shop 12 to shop 34.
         If strWork = "40" Or strWork = "41" Then
-            intTen向先 = CInt(strRowData(3).Substring(0, 4))
+            intTen向先 = CInt(strRowData(HtFldNum.汎用).Substring(0, 4))
         Else
-            intTen向先 = CInt(strRowData(1))
+            intTen向先 = CInt(strRowData(HtFldNum.店番))
         End If
         strNMzaiko = fncGetNM_MyTable(gdtbTENPO, intTen向先)
         If strNMzaiko = "未登録" Then
             If strWork = "40" Or strWork = "41" Then
-                strBikou += "　／出庫店舗 未登録 " & strRowData(3).Substring(0, 4)
+                strBikou += "　／出庫店舗 未登録 " & strRowData(HtFldNum.汎用).Substring(0, 4)
             Else
-                strBikou += "　／店舗未登録" & strRowData(1)
+                strBikou += "　／店舗未登録" & strRowData(HtFldNum.店番)
             End If
             subAppendErrFile(strRowData, strBikou, " ", " ")
             '集信へはWriteする。但し、商品が無かった時。
@@ -886,8 +886,8 @@ Public Class frmMT0103
 
             gobjHACY.mudtKey.intTENPO = intTen向先
             gobjHACY.mudtKey.intKUBN = 1
-            gobjHACY.mudtKey.intSIIRE = If(IsNumeric(strRowData(9)), CInt(strRowData(9)), 0)
-            blnRet = gobjHACY.FncFindJAN(CLng(strRowData(4)))
+            gobjHACY.mudtKey.intSIIRE = If(IsNumeric(strRowData(HtFldNum.仕入)), CInt(strRowData(HtFldNum.仕入)), 0)
+            blnRet = gobjHACY.FncFindJAN(CLng(strRowData(HtFldNum.商品)))
             If blnRet = False Or gobjHACY.mintM_Raed_Max = 0 Then
                 strBikou += "　／発注未登録 又は 仕入完了"
                 subAppendErrFile(strRowData, strBikou, strNMzaiko, " ")
@@ -901,7 +901,7 @@ Public Class frmMT0103
                 With .mudtSYOHN(0)
                     .mintKAISYA = gintIni会社
                     .mintTENPO = intTen向先
-                    .mlngCD = CLng(strRowData(4))
+                    .mlngCD = CLng(strRowData(HtFldNum.商品))
                 End With
                 blnRet = gobjSYOHN.fnc商品_get()
                 If blnRet = False Then   '商品読込
@@ -930,7 +930,7 @@ Public Class frmMT0103
                         strBikou += "　／商品未登録"
                         subAppendErrFile(strRowData, "　／商品未登録", strNMzaiko, " ")
                         mint内容不正件数 += 1
-                        If strRowData(0) = "20" Then
+                        If strRowData(HtFldNum.区分) = "20" Then
                             ii = 1
                         Else
                             Return -2
@@ -975,7 +975,7 @@ Public Class frmMT0103
             Case "21", "22"
                 ' Saved before the add so that the next row's subCheckDbInsert can tell whether
                 ' the slip number changed.
-                mint前回仕入伝票 = CInt(strRowData(3))
+                mint前回仕入伝票 = CInt(strRowData(HtFldNum.汎用))
                 '仕入
                 If gintIniMATE = 1 Then
                     intRet = fncAdd仕入明細(strRowData, gobjSYOHN.mudtSYOHN(0))
@@ -999,7 +999,7 @@ Public Class frmMT0103
                     mint内容不正件数 += 1
                 End If
             Case "50"
-                mint前回返品伝票 = CInt(strRowData(3))
+                mint前回返品伝票 = CInt(strRowData(HtFldNum.汎用))
                 '返品
                 If gintIniMATE = 1 Then
                     intRet = fncAdd返品明細(strRowData, gobjSYOHN.mudtSYOHN(0))
@@ -1024,13 +1024,13 @@ Public Class frmMT0103
                 End If
             Case "40", "41"
                 '移動出                                 ------------------------------------
-                strNMzaiko = fncGetNM_MyTable(gdtbTENPO, CInt(strRowData(3).Substring(4, 4)))
+                strNMzaiko = fncGetNM_MyTable(gdtbTENPO, CInt(strRowData(HtFldNum.汎用).Substring(4, 4)))
                 If strNMzaiko = "未登録" Then
-                    strBikou += "　／入庫店舗 未登録 " & strRowData(3).Substring(4, 4)
-                    subAppendErrFile(strRowData, "　／入庫店舗 未登録 " & strRowData(3).Substring(4, 4), " ", " ")
+                    strBikou += "　／入庫店舗 未登録 " & strRowData(HtFldNum.汎用).Substring(4, 4)
+                    subAppendErrFile(strRowData, "　／入庫店舗 未登録 " & strRowData(HtFldNum.汎用).Substring(4, 4), " ", " ")
                     mint内容不正件数 += 1
                     Return -2
-                ElseIf strRowData(3).Substring(0, 4) = strRowData(3).Substring(4, 4) Then
+                ElseIf strRowData(HtFldNum.汎用).Substring(0, 4) = strRowData(HtFldNum.汎用).Substring(4, 4) Then
                     subAppendErrFile(strRowData, "　／移動店舗番号 同一", strNMzaiko, " ")
                     mint内容不正件数 += 1
                     Return -2

@@ -44,69 +44,69 @@ Module modToDB
 		strMsg = ""
 		
 		If strMsg = "" Then
-			If IsNumeric(strRowData(0)) = False Then
-				strMsg = "区分コードが数値でない " & strRowData(0)
+			If IsNumeric(strRowData(HtFldNum.区分)) = False Then
+				strMsg = "区分コードが数値でない " & strRowData(HtFldNum.区分)
 			End If
 		End If
 		
 		If strMsg = "" Then
-			If IsNumeric(strRowData(1)) = False Then
-				strMsg = "店番コードが数値でない " & strRowData(1)
+			If IsNumeric(strRowData(HtFldNum.店番)) = False Then
+				strMsg = "店番コードが数値でない " & strRowData(HtFldNum.店番)
 			End If
 		End If
 		
 		If strMsg = "" Then
-			If IsNumeric(strRowData(2)) = False Then
-				strMsg = "号機番号が数値でない " & strRowData(2)
+			If IsNumeric(strRowData(HtFldNum.号機)) = False Then
+				strMsg = "号機番号が数値でない " & strRowData(HtFldNum.号機)
 			End If
 		End If
 		
 		If strMsg = "" Then
-			If IsNumeric(strRowData(3)) = False Then
-				strMsg = "汎用コードが数値でない " & strRowData(3)
+			If IsNumeric(strRowData(HtFldNum.汎用)) = False Then
+				strMsg = "汎用コードが数値でない " & strRowData(HtFldNum.汎用)
 			End If
 		End If
 		
 		If strMsg = "" Then
-			If IsNumeric(strRowData(4)) = False Then
-				strMsg = "商品コードが数値でない " & strRowData(4)
+			If IsNumeric(strRowData(HtFldNum.商品)) = False Then
+				strMsg = "商品コードが数値でない " & strRowData(HtFldNum.商品)
 			End If
 		End If
 		
 		If strMsg = "" Then
-			If IsNumeric(strRowData(5)) = False Then
-				strMsg = "数量が数値でない " & strRowData(5)
+			If IsNumeric(strRowData(HtFldNum.数量)) = False Then
+				strMsg = "数量が数値でない " & strRowData(HtFldNum.数量)
 			End If
 		End If
 		
 		'日付の時だけ特例
-		Dim strYYMMDD As String = "20" & strRowData(6).Insert(2, "/").Insert(5, "/")
+		Dim strYYMMDD As String = "20" & strRowData(HtFldNum.日付).Insert(2, "/").Insert(5, "/")
 		' strYYMMDD turns the field "240315" into "2024/03/15". A date field shorter than 4
 		' characters throws when strYYMMDD is built, even after an earlier field has failed.
 		If strMsg = "" Then
 			If IsDate(strYYMMDD) = False Then
-				strMsg = "日付の値が不正 " & strRowData(6)
+				strMsg = "日付の値が不正 " & strRowData(HtFldNum.日付)
 			End If
 		End If
 		
 		If strMsg = "" Then
-			If IsNumeric(strRowData(7)) = False Then
-				strMsg = "時刻が数値でない " & strRowData(7)
+			If IsNumeric(strRowData(HtFldNum.時刻)) = False Then
+				strMsg = "時刻が数値でない " & strRowData(HtFldNum.時刻)
 			End If
 		End If
 		
 		If strMsg = "" Then
-			If IsNumeric(strRowData(8)) = False Then
-				strMsg = "担当者コードが数値でない " & strRowData(8)
+			If IsNumeric(strRowData(HtFldNum.担当)) = False Then
+				strMsg = "担当者コードが数値でない " & strRowData(HtFldNum.担当)
 			End If
 		End If
 		
 		If strMsg = "" Then
 			' An empty or all-space supplier code is accepted, and the product's supplier is used
 			' instead.
-			If strRowData(9) <> Space(strRowData(9).Length) Then
-				If IsNumeric(strRowData(9)) = False Then
-					strMsg = "仕入先コードが数値でない " & strRowData(9)
+			If strRowData(HtFldNum.仕入) <> Space(strRowData(HtFldNum.仕入).Length) Then
+				If IsNumeric(strRowData(HtFldNum.仕入)) = False Then
+					strMsg = "仕入先コードが数値でない " & strRowData(HtFldNum.仕入)
 				End If
 			End If
 		End If

@@ -50,8 +50,8 @@ Module mod仕入Mate2
 
         ' The supplier comes from column 9 when it is numeric and non-zero. Otherwise the order's
         ' supplier is used.
-        If IsNumeric(strRowData(9)) Then
-            intSIIRE = CInt(strRowData(9))
+        If IsNumeric(strRowData(HtFldNum.仕入)) Then
+            intSIIRE = CInt(strRowData(HtFldNum.仕入))
         End If
 
         If intSIIRE = 0 Then
@@ -72,14 +72,14 @@ Module mod仕入Mate2
 
         'Ｍヘッダ
         mudtKey.intS_DATE = gintPC処理日
-        mudtKey.intTENPO = CInt(strRowData(1))
+        mudtKey.intTENPO = CInt(strRowData(HtFldNum.店番))
         mudtKey.intKUBN = intKUBN
         mudtKey.intSIIRE = intSIIRE
         ' A six-digit yymmdd column becomes yyyymmdd with "20" in front.
-        mudtKey.intDDATE = CInt("20" & strRowData(6))
-        mudtKey.intDENP = CInt(strRowData(3))
+        mudtKey.intDDATE = CInt("20" & strRowData(HtFldNum.日付))
+        mudtKey.intDENP = CInt(strRowData(HtFldNum.汎用))
 
-        gobjSITZ.mlngTANTO = CLng(strRowData(8))
+        gobjSITZ.mlngTANTO = CLng(strRowData(HtFldNum.担当))
 
         With udtM
             .intLine = mlstM.Count + 1
@@ -94,7 +94,7 @@ Module mod仕入Mate2
             .intHAHOU = udtHACYU.intHAHOU
             .intITAK = udtHACYU.intITAK
             .intTAXKUBN = udtHACYU.intTAXKUBN
-            .decKOSU = CDec(strRowData(5))
+            .decKOSU = CDec(strRowData(HtFldNum.数量))
             .decDKIN = udtHACYU.decDKIN
             .decDKINS = udtHACYU.decDKINS
             .decUKIN = udtHACYU.decUKIN

@@ -33,15 +33,15 @@ Module mod棚卸
             ' The key is overwritten on every row, so the slip is saved under the store and
             ' terminal of the last row added.
             .intKAISYA = gintIni会社
-            .intTENPO = CInt(strRowData(1))
-            .intHTNO = CInt(strRowData(2))
+            .intTENPO = CInt(strRowData(HtFldNum.店番))
+            .intHTNO = CInt(strRowData(HtFldNum.号機))
             .intDENP = 0
             .intKUBN = intSKUBN
         End With
 
 
         'Modify 2007/02/07 棚卸単位にセット会社コードを追加
-        gobjTNATZ.mlngTANTO = strRowData(8)
+        gobjTNATZ.mlngTANTO = strRowData(HtFldNum.担当)
 
 
         '明細データ作成
@@ -53,20 +53,20 @@ Module mod棚卸
             .intSDATE = gintPC処理日
             ' Time is taken as six digits HHmmss or as four digits HHmm with "00" seconds added,
             ' so "0930" becomes "093000". Any other length leaves STIME unset.
-            If strRowData(7).Length = 6 Then
-                .intSTIME = strRowData(7)
-            ElseIf strRowData(7).Length = 4 Then
-                .intSTIME = strRowData(7) & "00"
+            If strRowData(HtFldNum.時刻).Length = 6 Then
+                .intSTIME = strRowData(HtFldNum.時刻)
+            ElseIf strRowData(HtFldNum.時刻).Length = 4 Then
+                .intSTIME = strRowData(HtFldNum.時刻) & "00"
             End If
-            .intTANA = strRowData(3)
-            .lngTANTO = strRowData(8)
+            .intTANA = strRowData(HtFldNum.汎用)
+            .lngTANTO = strRowData(HtFldNum.担当)
             .intSIIRE = udtSYOHN.mintSIIRE
             .intMAKER = udtSYOHN.mintMAKER
             .intBUMON = udtSYOHN.mintBUMON
             .lngJAN = udtSYOHN.mlngCD
             .intITAK = udtSYOHN.mintITAK
             .intTAXKUBN = udtSYOHN.mintSIRTAX
-            .decKOSU = strRowData(5)
+            .decKOSU = strRowData(HtFldNum.数量)
             .decDKIN = udtSYOHN.mdecDKIN
             .decDKINS = udtSYOHN.mdecDKINS
             .decUKIN = udtSYOHN.mdecUKIN

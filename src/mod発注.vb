@@ -15,7 +15,7 @@ Module mod発注
         Dim i As Integer
         Dim intRet As Integer
         Dim int仮発注区分 As Integer
-        Dim lng入力納品日 As Long = If(IsNumeric(strRowData(3)), CLng(strRowData(3)), 0)
+        Dim lng入力納品日 As Long = If(IsNumeric(strRowData(HtFldNum.汎用)), CLng(strRowData(HtFldNum.汎用)), 0)
 
         intRet = -1
 
@@ -38,8 +38,8 @@ Module mod発注
         int仕入先 = 0
         ' A numeric supplier in column 9 replaces the product's supplier. A blank, non-numeric or
         ' zero value falls back to the product's supplier.
-        If IsNumeric(strRowData(9)) = True Then
-            int仕入先 = strRowData(9)
+        If IsNumeric(strRowData(HtFldNum.仕入)) = True Then
+            int仕入先 = strRowData(HtFldNum.仕入)
         End If
 
         If int仕入先 = 0 Then
@@ -63,8 +63,8 @@ Module mod発注
         End If
 
         '納品日の取得
-        If IsNumeric(strRowData(3)) Then
-            int納品日 = CInt(strRowData(3)) + 20000000
+        If IsNumeric(strRowData(HtFldNum.汎用)) Then
+            int納品日 = CInt(strRowData(HtFldNum.汎用)) + 20000000
         ElseIf bln = True Then
             int納品日 = fncGet納品日(gobjSIIRE.mudtSIIRE(0)) '発注時納品日
         End If
@@ -72,7 +72,7 @@ Module mod発注
         gobjSYOHN_H.mudtSYOHN_H = New clsSYOHN_H.mclsSYOHN_H.Data(0) {}
         With gobjSYOHN_H.mudtSYOHN_H(0)
             .mintKAISYA = gintIni会社
-            .mintTENPO = CInt(strRowData(1))
+            .mintTENPO = CInt(strRowData(HtFldNum.店番))
             .mlngCD = udtSYOHN.mlngCD
             bln = gobjSYOHN_H.fnc発注商品_get()
         End With
@@ -111,14 +111,14 @@ Module mod発注
                 .intSDATE = gintPC処理日
                 .intNDATE = int納品日
                 'Modify 2007/02/13 発注日は年月日の何れかを入れる
-                .intHDATE = CInt("20" & strRowData(6))
-                .lngJAN = CLng(strRowData(4))
+                .intHDATE = CInt("20" & strRowData(HtFldNum.日付))
+                .lngJAN = CLng(strRowData(HtFldNum.商品))
                 .strJANNM = udtSYOHN.mstrNM
                 .intBUNRI = gobjBumon.mudtBUMON(0).mintGRUP
                 .intBUMON = udtSYOHN.mintBUMON
                 .intSIIRE = int仕入先
                 .strSIIRENM = gobjSIIRE.mudtSIIRE(0).mstrNM
-                .lngTANTO = strRowData(8)
+                .lngTANTO = strRowData(HtFldNum.担当)
                 .intKUBN = 0                   '発注区分
                 .intHAHOU = gobjSIIRE.mudtSIIRE(0).mintHAHOU '発注方法
                 .intIKUBN = udtSYOHN.mintITAK       '委託区分
@@ -135,18 +135,18 @@ Module mod発注
                     .decUKINS = udtSYOHN.mdecUKINS  '内税上代
                     .decDKINS = udtSYOHN.mdecDKINS
                 End If
-                .decKOSU = strRowData(5)
+                .decKOSU = strRowData(HtFldNum.数量)
                 .intKOSI = 0  '更新回数
                 .strMEMO1 = " "
                 .strMEMO2 = " "
-                .intHTNO = strRowData(2)
+                .intHTNO = strRowData(HtFldNum.号機)
                 .intTNMTNO = gintIni端末
                 .strPGMID = gstrPGMID
             End With
 
             .mintM_udt_Max = 1
             .mintKaisya = gintIni会社
-            .mlngTANTO = strRowData(8)
+            .mlngTANTO = strRowData(HtFldNum.担当)
             .mintTNMTNO = gintIni端末
             .mstrPGMID = gstrPGMID
         End With
