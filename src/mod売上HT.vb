@@ -95,7 +95,7 @@ Module mod売上HT
                                 ' The slip number is at positions 9-12. A new number before any
                                 ' total line means the previous slip had no total, so it is logged
                                 ' and written as it stands.
-                                If blnIsMeisai AndAlso dbl明細伝票番号 <> strFields(7) Then
+                                If blnIsMeisai AndAlso dbl明細伝票番号 <> strFields(Field_M.DENP) Then
                                     strErrmsg = "●異常売上ﾃﾞｰﾀ。合計行なしで異なる伝票番号の明細行となる、  伝票番号=" & dbl明細伝票番号 & "  ﾌｧｲﾙ名=" & strFile
                                     subPutLog(strErrmsg)
                                     frmMT0103.lblUriResult.Text = strErrmsg
@@ -103,7 +103,7 @@ Module mod売上HT
                                     subCheckExistsInsert(strFile, mlstM, mlstBara, mlstT, False)
                                 End If
 
-                                dbl明細伝票番号 = strFields(7)
+                                dbl明細伝票番号 = strFields(Field_M.DENP)
                                 blnIsMeisai = True
 
                                 ' A False result is logged as a missing product or department
@@ -114,11 +114,11 @@ Module mod売上HT
                                     ' the success branch.
                                     If mlstM(mlstM.Count - 1).intMKUBN = 1 Then '売上区分が 1("バラ") の商品がある場合
 
-                                        intIdx = fncAdd売上バラ(mlstM(mlstM.Count - 1), mlstBara, CInt(strFields(2)))
+                                        intIdx = fncAdd売上バラ(mlstM(mlstM.Count - 1), mlstBara, CInt(strFields(Field_M.TENPO)))
 
                                         If intIdx < 0 Then
-                                            strErrmsg = "●異常売上ﾃﾞｰﾀ。バラ商品情報 無し。  JAN=" & strFields(12) & _
-                                                                  "  部門番号=" & strFields(10) & "  伝票番号=" & dbl明細伝票番号 & _
+                                            strErrmsg = "●異常売上ﾃﾞｰﾀ。バラ商品情報 無し。  JAN=" & strFields(Field_M.JAN) & _
+                                                                  "  部門番号=" & strFields(Field_M.BUMON) & "  伝票番号=" & dbl明細伝票番号 & _
                                                                   "  ﾌｧｲﾙ名=" & strFile
 
                                             subPutLog(strErrmsg)
@@ -128,8 +128,8 @@ Module mod売上HT
 
                                     End If
                                 Else
-                                    strErrmsg = "●異常売上ﾃﾞｰﾀ。商品ｺｰﾄﾞ 又は 部門ｺｰﾄﾞ 無し。  JAN=" & strFields(12) & _
-                                                           "  部門番号=" & strFields(10) & "  伝票番号=" & dbl明細伝票番号 & _
+                                    strErrmsg = "●異常売上ﾃﾞｰﾀ。商品ｺｰﾄﾞ 又は 部門ｺｰﾄﾞ 無し。  JAN=" & strFields(Field_M.JAN) & _
+                                                           "  部門番号=" & strFields(Field_M.BUMON) & "  伝票番号=" & dbl明細伝票番号 & _
                                                            "  ﾌｧｲﾙ名=" & strFile
 
                                     subPutLog(strErrmsg)
@@ -259,7 +259,7 @@ Module mod売上HT
     End Sub
 
     ''' <summary>
-    ''' Maps one 113-byte detail line onto strFields(0..32) by fixed positions. Returns the net line
+    ''' Maps one 113-byte detail line onto strFields, in Field_M order, by fixed positions. Returns the net line
     ''' amount only for lines flagged "2" (positions 64-65 = "00"); lines flagged "1" return 0.
     ''' </summary>
     Public Function fncSetFieldMeisai(ByVal str1Line As String, ByVal strFields() As String) As Decimal
@@ -288,59 +288,59 @@ Module mod売上HT
             decTanka = (dec売価合計額 - dec小計計上金額) / dblKOSU
         End If
 
-        strFields(0) = str1Line.Substring(0, 2)
-        strFields(1) = "20" & str1Line.Substring(66, 6)
-        strFields(2) = str1Line.Substring(2, 4)
-        strFields(3) = str1Line.Substring(6, 3)         '57DENKU
-        strFields(4) = "1"
-        strFields(5) = str1Line.Substring(30, 13)
-        strFields(6) = "20" & str1Line.Substring(66, 6)
-        strFields(7) = str1Line.Substring(9, 4)
-        strFields(8) = str1Line.Substring(13, 4)
-        strFields(9) = str1Line.Substring(72, 5)
-        strFields(10) = tmp_SiiredataIntCode.ToString
-        strFields(11) = "1"
-        strFields(12) = str1Line.Substring(17, 13)
-        strFields(13) = str1Line.Substring(93, 3)         '57SYOHI
-        strFields(14) = "0"
-        strFields(15) = IIf(str1Line.Substring(64, 2) = "00", "2", "1").ToString
-        strFields(16) = str1Line.Substring(50, 5)
-        strFields(17) = "0"
-        strFields(18) = "0"
-        strFields(19) = "0"
-        strFields(20) = "0"
+        strFields(Field_M.D_KUBN) = str1Line.Substring(0, 2)
+        strFields(Field_M.S_DATE) = "20" & str1Line.Substring(66, 6)
+        strFields(Field_M.TENPO) = str1Line.Substring(2, 4)
+        strFields(Field_M.REGNO) = str1Line.Substring(6, 3)         '57DENKU
+        strFields(Field_M.KUBN) = "1"
+        strFields(Field_M.KYAKU) = str1Line.Substring(30, 13)
+        strFields(Field_M.DDATE) = "20" & str1Line.Substring(66, 6)
+        strFields(Field_M.DENP) = str1Line.Substring(9, 4)
+        strFields(Field_M.GYO) = str1Line.Substring(13, 4)
+        strFields(Field_M.TANTO) = str1Line.Substring(72, 5)
+        strFields(Field_M.BUMON) = tmp_SiiredataIntCode.ToString
+        strFields(Field_M.KYKSU) = "1"
+        strFields(Field_M.JAN) = str1Line.Substring(17, 13)
+        strFields(Field_M.MIX) = str1Line.Substring(93, 3)         '57SYOHI
+        strFields(Field_M.TOKUBAI) = "0"
+        strFields(Field_M.TAXKUBN) = IIf(str1Line.Substring(64, 2) = "00", "2", "1").ToString
+        strFields(Field_M.KOSU) = str1Line.Substring(50, 5)
+        strFields(Field_M.DKIN) = "0"
+        strFields(Field_M.DKINS) = "0"
+        strFields(Field_M.UKIN) = "0"
+        strFields(Field_M.UKINS) = "0"
         ' Int rounds toward negative infinity, so -2.5 per unit becomes -3, not -2.
-        strFields(21) = Int(decTanka).ToString
-        strFields(22) = Int(decTanka).ToString
-        strFields(23) = (dec売価合計額 - dec小計計上金額).ToString
-        strFields(24) = (dec売価合計額 - dec小計計上金額).ToString
+        strFields(Field_M.URKIN) = Int(decTanka).ToString
+        strFields(Field_M.URKINS) = Int(decTanka).ToString
+        strFields(Field_M.URKEI) = (dec売価合計額 - dec小計計上金額).ToString
+        strFields(Field_M.URKEIS) = (dec売価合計額 - dec小計計上金額).ToString
         ' The kind is forced to "0" when there is no subtotal amount, whatever position 77 holds.
         If 0 = dec小計計上金額 Then
-            strFields(25) = "0"
+            strFields(Field_M.NKUBN) = "0"
         Else
-            strFields(25) = str1Line.Substring(77, 1)
+            strFields(Field_M.NKUBN) = str1Line.Substring(77, 1)
         End If
-        strFields(26) = str1Line.Substring(78, 9)
-        strFields(27) = str1Line.Substring(78, 9)
-        strFields(28) = "0"
+        strFields(Field_M.NEBK) = str1Line.Substring(78, 9)
+        strFields(Field_M.NEBKS) = str1Line.Substring(78, 9)
+        strFields(Field_M.SKEIANBN) = "0"
 
-        ' Only kind "3" copies the amount into field 29.
-        If strFields(25) = "3" Then
-            strFields(29) = strFields(27)
+        ' Only kind "3" copies the amount into MIXANBN.
+        If strFields(Field_M.NKUBN) = "3" Then
+            strFields(Field_M.MIXANBN) = strFields(Field_M.NEBKS)
         Else
-            strFields(29) = "0"
+            strFields(Field_M.MIXANBN) = "0"
         End If
 
-        strFields(30) = "0"
-        strFields(31) = str1Line.Substring(43, 3)
-        strFields(32) = str1Line.Substring(87, 6)
+        strFields(Field_M.TAXANBN) = "0"
+        strFields(Field_M.KYKSO) = str1Line.Substring(43, 3)
+        strFields(Field_M.UTIME) = str1Line.Substring(87, 6)
 
         Dim decKINGAKU As Decimal
         Dim dec単価 As Decimal
 
-        ' For flag "1" lines, fields 23 and 21 are overwritten with the tax-excluded amount and
-        ' its per-unit floor. Fields 24 and 22 keep the tax-included values.
-        If strFields(15) = "1" Then
+        ' For flag "1" lines, URKEI and URKIN are overwritten with the tax-excluded amount and
+        ' its per-unit floor. URKEIS and URKINS keep the tax-included values.
+        If strFields(Field_M.TAXKUBN) = "1" Then
             decKINGAKU = fncGet税抜額(dec売価合計額 - dec小計計上金額, gint端数処理, tmp_SiiredataIntCode)
 
             dec単価 = 0
@@ -349,11 +349,11 @@ Module mod売上HT
                 dec単価 = Int(decKINGAKU / dblKOSU)
             End If
 
-            strFields(23) = decKINGAKU.ToString
-            strFields(21) = dec単価.ToString
+            strFields(Field_M.URKEI) = decKINGAKU.ToString
+            strFields(Field_M.URKIN) = dec単価.ToString
         End If
 
-        If strFields(15) = "2" Then
+        If strFields(Field_M.TAXKUBN) = "2" Then
             dbl明細計上金額 = dec売価合計額 - dec小計計上金額
         End If
 
@@ -429,38 +429,38 @@ Module mod売上HT
     End Sub
 
     ''' <summary>
-    ''' Intermediate total record for total lines without the final mark at position 103. Field 14
+    ''' Intermediate total record for total lines without the final mark at position 103. DATA1
     ''' takes positions 42-50 unchanged.
     ''' </summary>
     Public Sub subSetFieldGoukei_T(ByVal str1Line As String, ByVal strFields() As String)
 
-        strFields(0) = str1Line.Substring(0, 2)
-        strFields(1) = "20" & str1Line.Substring(60, 6)
-        strFields(2) = str1Line.Substring(2, 4)
-        strFields(3) = str1Line.Substring(6, 3)
-        strFields(4) = "1"
-        strFields(5) = "0"
-        strFields(6) = str1Line.Substring(87, 13)
-        strFields(7) = "20" & str1Line.Substring(60, 6)
-        strFields(8) = str1Line.Substring(9, 4)
-        strFields(9) = str1Line.Substring(13, 4)
-        strFields(10) = str1Line.Substring(72, 5)
-        strFields(11) = str1Line.Substring(100, 3)
-        strFields(12) = str1Line.Substring(66, 6)
-        strFields(13) = str1Line.Substring(77, 1)
-        strFields(14) = str1Line.Substring(42, 9)
-        strFields(15) = "0"  '釣錢金額
-        strFields(16) = "0"
-        strFields(17) = "0"
-        strFields(18) = "0"
-        strFields(19) = "0"
-        strFields(20) = "0"
-        strFields(21) = "0"
-        strFields(22) = "0"
-        strFields(23) = "0"
-        strFields(24) = "0"
-        strFields(25) = "0"
-        strFields(26) = "0"
+        strFields(Field_G.D_KUBN) = str1Line.Substring(0, 2)
+        strFields(Field_G.S_DATE) = "20" & str1Line.Substring(60, 6)
+        strFields(Field_G.TENPO) = str1Line.Substring(2, 4)
+        strFields(Field_G.REGNO) = str1Line.Substring(6, 3)
+        strFields(Field_G.KUBN) = "1"
+        strFields(Field_G.KYAKU) = "0"
+        strFields(Field_G.CCD) = str1Line.Substring(87, 13)
+        strFields(Field_G.DDATE) = "20" & str1Line.Substring(60, 6)
+        strFields(Field_G.DENP) = str1Line.Substring(9, 4)
+        strFields(Field_G.GYO) = str1Line.Substring(13, 4)
+        strFields(Field_G.TANTO) = str1Line.Substring(72, 5)
+        strFields(Field_G.KYKSO) = str1Line.Substring(100, 3)
+        strFields(Field_G.UTIME) = str1Line.Substring(66, 6)
+        strFields(Field_G.DKUBN) = str1Line.Substring(77, 1)
+        strFields(Field_G.DATA1) = str1Line.Substring(42, 9)
+        strFields(Field_G.DATA2) = "0"  '釣錢金額
+        strFields(Field_G.DATA3) = "0"
+        strFields(Field_G.DATA4) = "0"
+        strFields(Field_G.DATA5) = "0"
+        strFields(Field_G.DATA6) = "0"
+        strFields(Field_G.DATA7) = "0"
+        strFields(Field_G.DATA8) = "0"
+        strFields(Field_G.DATA9) = "0"
+        strFields(Field_G.DATA10) = "0"
+        strFields(Field_G.DATA11) = "0"
+        strFields(Field_G.DATA12) = "0"
+        strFields(Field_G.DATA13) = "0"
 
 
     End Sub
@@ -477,46 +477,46 @@ Module mod売上HT
         dec合計額 = CDec(str1Line.Substring(42, 9))
         dec回収額 = CDec(str1Line.Substring(51, 9))
 
-        strFields(0) = str1Line.Substring(0, 2)
-        strFields(1) = "20" & str1Line.Substring(60, 6)
-        strFields(2) = str1Line.Substring(2, 4)
-        strFields(3) = str1Line.Substring(6, 3)
-        strFields(4) = "1"
-        strFields(5) = "0"
-        strFields(6) = str1Line.Substring(87, 13)
-        strFields(7) = "20" & str1Line.Substring(60, 6)
-        strFields(8) = str1Line.Substring(9, 4)
-        strFields(9) = str1Line.Substring(13, 4)
-        strFields(10) = str1Line.Substring(72, 5)
-        strFields(11) = str1Line.Substring(100, 3)
-        strFields(12) = str1Line.Substring(66, 6)
-        strFields(13) = str1Line.Substring(77, 1)
-        If strFields(13) = "1" Then
-            strFields(14) = (dec合計額 - dec回収額).ToString
-            strFields(15) = dec回収額.ToString
+        strFields(Field_G.D_KUBN) = str1Line.Substring(0, 2)
+        strFields(Field_G.S_DATE) = "20" & str1Line.Substring(60, 6)
+        strFields(Field_G.TENPO) = str1Line.Substring(2, 4)
+        strFields(Field_G.REGNO) = str1Line.Substring(6, 3)
+        strFields(Field_G.KUBN) = "1"
+        strFields(Field_G.KYAKU) = "0"
+        strFields(Field_G.CCD) = str1Line.Substring(87, 13)
+        strFields(Field_G.DDATE) = "20" & str1Line.Substring(60, 6)
+        strFields(Field_G.DENP) = str1Line.Substring(9, 4)
+        strFields(Field_G.GYO) = str1Line.Substring(13, 4)
+        strFields(Field_G.TANTO) = str1Line.Substring(72, 5)
+        strFields(Field_G.KYKSO) = str1Line.Substring(100, 3)
+        strFields(Field_G.UTIME) = str1Line.Substring(66, 6)
+        strFields(Field_G.DKUBN) = str1Line.Substring(77, 1)
+        If strFields(Field_G.DKUBN) = "1" Then
+            strFields(Field_G.DATA1) = (dec合計額 - dec回収額).ToString
+            strFields(Field_G.DATA2) = dec回収額.ToString
         Else
-            strFields(14) = dec合計額.ToString
-            strFields(15) = "0"
+            strFields(Field_G.DATA1) = dec合計額.ToString
+            strFields(Field_G.DATA2) = "0"
         End If
-        strFields(16) = "0"
-        strFields(17) = "0"
-        strFields(18) = "0"
-        strFields(19) = "0"
-        strFields(20) = "0"
-        strFields(21) = "0"
-        strFields(22) = "0"
-        strFields(23) = "0"
-        strFields(24) = "0"
-        strFields(25) = "0"
-        strFields(26) = "0"
+        strFields(Field_G.DATA3) = "0"
+        strFields(Field_G.DATA4) = "0"
+        strFields(Field_G.DATA5) = "0"
+        strFields(Field_G.DATA6) = "0"
+        strFields(Field_G.DATA7) = "0"
+        strFields(Field_G.DATA8) = "0"
+        strFields(Field_G.DATA9) = "0"
+        strFields(Field_G.DATA10) = "0"
+        strFields(Field_G.DATA11) = "0"
+        strFields(Field_G.DATA12) = "0"
+        strFields(Field_G.DATA13) = "0"
 
         fncSetFieldGoukei_Last = dec回収額
 
     End Function
 
     ''' <summary>
-    ''' Refund record. The kind is forced to "1" and the collected amount is stored negated in field
-    ''' 14.
+    ''' Refund record. The kind is forced to "1" and the collected amount is stored negated in
+    ''' DATA1.
     ''' </summary>
     Public Sub subSetFieldGoukei_返金(ByVal str1Line As String, ByVal strFields() As String)
 
@@ -526,40 +526,40 @@ Module mod売上HT
         dec合計額 = CDec(str1Line.Substring(42, 9))
         dec回収額 = CDec(str1Line.Substring(51, 9))
 
-        strFields(0) = str1Line.Substring(0, 2)
-        strFields(1) = "20" & str1Line.Substring(60, 6)
-        strFields(2) = str1Line.Substring(2, 4)
-        strFields(3) = str1Line.Substring(6, 3)
-        strFields(4) = "1"
-        strFields(5) = "0"
-        strFields(6) = str1Line.Substring(87, 13)
-        strFields(7) = "20" & str1Line.Substring(60, 6)
-        strFields(8) = str1Line.Substring(9, 4)
-        strFields(9) = str1Line.Substring(13, 4)
-        strFields(10) = str1Line.Substring(72, 5)
-        strFields(11) = str1Line.Substring(100, 3)
-        strFields(12) = str1Line.Substring(66, 6)
-        strFields(13) = "1"
-        strFields(14) = (-1 * dec回収額).ToString
-        strFields(15) = "0"
-        strFields(16) = "0"
-        strFields(17) = "0"
-        strFields(18) = "0"
-        strFields(19) = "0"
-        strFields(20) = "0"
-        strFields(21) = "0"
-        strFields(22) = "0"
-        strFields(23) = "0"
-        strFields(24) = "0"
-        strFields(25) = "0"
-        strFields(26) = "0"
+        strFields(Field_G.D_KUBN) = str1Line.Substring(0, 2)
+        strFields(Field_G.S_DATE) = "20" & str1Line.Substring(60, 6)
+        strFields(Field_G.TENPO) = str1Line.Substring(2, 4)
+        strFields(Field_G.REGNO) = str1Line.Substring(6, 3)
+        strFields(Field_G.KUBN) = "1"
+        strFields(Field_G.KYAKU) = "0"
+        strFields(Field_G.CCD) = str1Line.Substring(87, 13)
+        strFields(Field_G.DDATE) = "20" & str1Line.Substring(60, 6)
+        strFields(Field_G.DENP) = str1Line.Substring(9, 4)
+        strFields(Field_G.GYO) = str1Line.Substring(13, 4)
+        strFields(Field_G.TANTO) = str1Line.Substring(72, 5)
+        strFields(Field_G.KYKSO) = str1Line.Substring(100, 3)
+        strFields(Field_G.UTIME) = str1Line.Substring(66, 6)
+        strFields(Field_G.DKUBN) = "1"
+        strFields(Field_G.DATA1) = (-1 * dec回収額).ToString
+        strFields(Field_G.DATA2) = "0"
+        strFields(Field_G.DATA3) = "0"
+        strFields(Field_G.DATA4) = "0"
+        strFields(Field_G.DATA5) = "0"
+        strFields(Field_G.DATA6) = "0"
+        strFields(Field_G.DATA7) = "0"
+        strFields(Field_G.DATA8) = "0"
+        strFields(Field_G.DATA9) = "0"
+        strFields(Field_G.DATA10) = "0"
+        strFields(Field_G.DATA11) = "0"
+        strFields(Field_G.DATA12) = "0"
+        strFields(Field_G.DATA13) = "0"
 
     End Sub
 
     ''' <summary>
     ''' Summary record for the slip. Example: pre-discount total 1000 (33-41), discount 100, taxable
     ''' sales 600 (17-25). The after-discount total is 900 and the taxable share is Int(100 × 600 /
-    ''' 1000) = 60. That leaves a taxable amount of 540, and field 22 = 900 − 540 = 360.
+    ''' 1000) = 60. That leaves a taxable amount of 540, and DATA9 = 900 − 540 = 360.
     ''' </summary>
     Public Sub subSetFieldGoukei_0(ByVal str1Line As String, _
                                             ByVal strFields() As String, _
@@ -590,35 +590,35 @@ Module mod売上HT
         '小計計上額
         dec小計計上額 = dec売価計上額 - dec小計値引後_税込額
 
-        strFields(0) = str1Line.Substring(0, 2)
-        strFields(1) = "20" & str1Line.Substring(60, 6)
-        strFields(2) = str1Line.Substring(2, 4)
-        strFields(3) = str1Line.Substring(6, 3)
-        strFields(4) = "1"
-        strFields(5) = "0"
-        strFields(6) = str1Line.Substring(87, 13)
-        strFields(7) = "20" & str1Line.Substring(60, 6)
-        strFields(8) = str1Line.Substring(9, 4)
-        strFields(9) = str1Line.Substring(13, 4)
-        strFields(10) = str1Line.Substring(72, 5)
-        strFields(11) = str1Line.Substring(100, 3)
-        strFields(12) = str1Line.Substring(66, 6)
-        strFields(13) = "0"
-        strFields(14) = "1"  '合計区分
-        ' Quantity and detail-discount totals are taken before subReSetMeisai runs. Field 17
+        strFields(Field_G.D_KUBN) = str1Line.Substring(0, 2)
+        strFields(Field_G.S_DATE) = "20" & str1Line.Substring(60, 6)
+        strFields(Field_G.TENPO) = str1Line.Substring(2, 4)
+        strFields(Field_G.REGNO) = str1Line.Substring(6, 3)
+        strFields(Field_G.KUBN) = "1"
+        strFields(Field_G.KYAKU) = "0"
+        strFields(Field_G.CCD) = str1Line.Substring(87, 13)
+        strFields(Field_G.DDATE) = "20" & str1Line.Substring(60, 6)
+        strFields(Field_G.DENP) = str1Line.Substring(9, 4)
+        strFields(Field_G.GYO) = str1Line.Substring(13, 4)
+        strFields(Field_G.TANTO) = str1Line.Substring(72, 5)
+        strFields(Field_G.KYKSO) = str1Line.Substring(100, 3)
+        strFields(Field_G.UTIME) = str1Line.Substring(66, 6)
+        strFields(Field_G.DKUBN) = "0"
+        strFields(Field_G.DATA1) = "1"  '合計区分
+        ' Quantity and detail-discount totals are taken before subReSetMeisai runs. DATA4
         ' therefore excludes the subtotal-discount shares that subReSetMeisai adds to decNEBKS.
-        strFields(15) = fncGetTotalKosu(lstM)
-        strFields(16) = dec小計値引後_合計額.ToString
-        strFields(17) = fncGetTotal明細値引(lstM)
-        strFields(18) = str小計値引区分
-        strFields(19) = (-1 * dec小計値引額).ToString  '値引額
-        strFields(20) = "0"
-        strFields(21) = dec小計計上額.ToString
-        strFields(22) = (dec小計値引後_合計額 - dec小計計上額).ToString
-        strFields(23) = "0"
-        strFields(24) = str1Line.Substring(26, 7)
-        strFields(25) = "0"
-        strFields(26) = "0"
+        strFields(Field_G.DATA2) = fncGetTotalKosu(lstM)
+        strFields(Field_G.DATA3) = dec小計値引後_合計額.ToString
+        strFields(Field_G.DATA4) = fncGetTotal明細値引(lstM)
+        strFields(Field_G.DATA5) = str小計値引区分
+        strFields(Field_G.DATA6) = (-1 * dec小計値引額).ToString  '値引額
+        strFields(Field_G.DATA7) = "0"
+        strFields(Field_G.DATA8) = dec小計計上額.ToString
+        strFields(Field_G.DATA9) = (dec小計値引後_合計額 - dec小計計上額).ToString
+        strFields(Field_G.DATA10) = "0"
+        strFields(Field_G.DATA11) = str1Line.Substring(26, 7)
+        strFields(Field_G.DATA12) = "0"
+        strFields(Field_G.DATA13) = "0"
         '再設定処理
         If dec小計値引額 <> 0 Then
             ' Acts on mlstM rather than lstM; the caller shown passes mlstM itself.
@@ -628,44 +628,44 @@ Module mod売上HT
     End Sub
 
     ''' <summary>
-    ''' Record for "71", "72" and "73" lines, with kind "25". The amount at 33-41 goes to field 14
-    ''' for "71" and to field 15 for the others. Positions 42-50 go to field 26.
+    ''' Record for "71", "72" and "73" lines, with kind "25". The amount at 33-41 goes to DATA1
+    ''' for "71" and to DATA2 for the others. Positions 42-50 go to DATA13.
     ''' </summary>
     Public Sub subSetFieldGoukei_準備回収最終(ByVal str1Line As String, ByVal strFields() As String)
 
-        strFields(0) = str1Line.Substring(0, 2)
-        strFields(1) = "20" & str1Line.Substring(60, 6)
-        strFields(2) = str1Line.Substring(2, 4)
-        strFields(3) = str1Line.Substring(6, 3)
-        strFields(4) = "1"
-        strFields(5) = "0"
-        strFields(6) = str1Line.Substring(87, 13)
-        strFields(7) = "20" & str1Line.Substring(60, 6)
-        strFields(8) = str1Line.Substring(9, 4)
-        strFields(9) = str1Line.Substring(13, 4)
-        strFields(10) = str1Line.Substring(72, 5)
-        strFields(11) = str1Line.Substring(100, 3)
-        strFields(12) = str1Line.Substring(66, 6)
-        strFields(13) = "25"
+        strFields(Field_G.D_KUBN) = str1Line.Substring(0, 2)
+        strFields(Field_G.S_DATE) = "20" & str1Line.Substring(60, 6)
+        strFields(Field_G.TENPO) = str1Line.Substring(2, 4)
+        strFields(Field_G.REGNO) = str1Line.Substring(6, 3)
+        strFields(Field_G.KUBN) = "1"
+        strFields(Field_G.KYAKU) = "0"
+        strFields(Field_G.CCD) = str1Line.Substring(87, 13)
+        strFields(Field_G.DDATE) = "20" & str1Line.Substring(60, 6)
+        strFields(Field_G.DENP) = str1Line.Substring(9, 4)
+        strFields(Field_G.GYO) = str1Line.Substring(13, 4)
+        strFields(Field_G.TANTO) = str1Line.Substring(72, 5)
+        strFields(Field_G.KYKSO) = str1Line.Substring(100, 3)
+        strFields(Field_G.UTIME) = str1Line.Substring(66, 6)
+        strFields(Field_G.DKUBN) = "25"
 
-        If strFields(0) = "71" Then
-            strFields(14) = str1Line.Substring(33, 9)
-            strFields(15) = "0"
+        If strFields(Field_G.D_KUBN) = "71" Then
+            strFields(Field_G.DATA1) = str1Line.Substring(33, 9)
+            strFields(Field_G.DATA2) = "0"
         Else
-            strFields(14) = "0"
-            strFields(15) = str1Line.Substring(33, 9)
+            strFields(Field_G.DATA1) = "0"
+            strFields(Field_G.DATA2) = str1Line.Substring(33, 9)
         End If
-        strFields(16) = "0"
-        strFields(17) = "0"
-        strFields(18) = "0"
-        strFields(19) = "0"
-        strFields(20) = "0"
-        strFields(21) = "0"
-        strFields(22) = "0"
-        strFields(23) = "0"
-        strFields(24) = "0"
-        strFields(25) = "0"
-        strFields(26) = str1Line.Substring(42, 9)
+        strFields(Field_G.DATA3) = "0"
+        strFields(Field_G.DATA4) = "0"
+        strFields(Field_G.DATA5) = "0"
+        strFields(Field_G.DATA6) = "0"
+        strFields(Field_G.DATA7) = "0"
+        strFields(Field_G.DATA8) = "0"
+        strFields(Field_G.DATA9) = "0"
+        strFields(Field_G.DATA10) = "0"
+        strFields(Field_G.DATA11) = "0"
+        strFields(Field_G.DATA12) = "0"
+        strFields(Field_G.DATA13) = str1Line.Substring(42, 9)
 
     End Sub
 

@@ -27,21 +27,21 @@ Module mod売上Pos
 
                 Else   '正常処理
 
-                    Select Case strFields(0)
+                    Select Case strFields(Field_M.D_KUBN)
                         Case "60"
 
                             If fncSetMeisaiData(strFields, mlstM) Then
 
                                 If mlstM(mlstM.Count - 1).intMKUBN = 1 Then '売上区分が 1("バラ") の商品がある場合
 
-                                    intIdx = fncAdd売上バラ(mlstM(mlstM.Count - 1), mlstBara, CInt(strFields(2)))
+                                    intIdx = fncAdd売上バラ(mlstM(mlstM.Count - 1), mlstBara, CInt(strFields(Field_M.TENPO)))
 
                                     If intIdx < 0 Then
 
                                         subPutLog("●異常売上ﾃﾞｰﾀ。バラ商品情報 無し。    " & _
-                                                    "JAN = " & strFields(12) & _
-                                                    "    部門番号=" & strFields(10) & _
-                                                    "    伝票番号=" & strFields(2) & _
+                                                    "JAN = " & strFields(Field_M.JAN) & _
+                                                    "    部門番号=" & strFields(Field_M.BUMON) & _
+                                                    "    伝票番号=" & strFields(Field_M.TENPO) & _
                                                     "    ﾌｧｲﾙ名=" & strFileName)
 
                                     End If

@@ -17,17 +17,17 @@ Module mod売上共通
         Dim lngJAN As Long
         Dim udtM As clsURTZ.ClsURTZ.Data_M
         udtM = New clsURTZ.ClsURTZ.Data_M
-        lngJAN = CLng(strFields(12))
+        lngJAN = CLng(strFields(Field_M.JAN))
 
         ' The department array is cut to one element so index 0 holds only this lookup's key and
         ' result.
         ReDim gobjBumon.mudtBUMON(0)
         ' A JAN of 0 marks a sale rung up by department. Tax, department and ITAK then come from
-        ' the department master instead of a product. Field 12 must be numeric or CLng throws.
+        ' the department master instead of a product. The JAN field must be numeric or CLng throws.
         If lngJAN = 0 Then
             '部門でオーダー
             gobjBumon.mudtBUMON(0).mintKAISYA = gintIni会社
-            gobjBumon.mudtBUMON(0).mintCD = CInt(strFields(10))
+            gobjBumon.mudtBUMON(0).mintCD = CInt(strFields(Field_M.BUMON))
             blnRet = gobjBumon.fnc部門_get
 
             '商品マスタ設定
@@ -42,7 +42,7 @@ Module mod売上共通
             gobjSYOHN.sub商品_Clear_All()
             With gobjSYOHN
                 .mudtSYOHN(0).mintKAISYA = gintIni会社
-                .mudtSYOHN(0).mintTENPO = CInt(strFields(2))
+                .mudtSYOHN(0).mintTENPO = CInt(strFields(Field_M.TENPO))
                 .mudtSYOHN(0).mlngCD = lngJAN
                 blnRet = gobjSYOHN.fnc商品_get
             End With
@@ -53,14 +53,14 @@ Module mod売上共通
 
         '取得した商品マスタを設定
         udtM.intMKUBN = gobjSYOHN.mudtSYOHN(0).mintSETKUB
-        udtM.intGYO = CInt(strFields(8))
+        udtM.intGYO = CInt(strFields(Field_M.GYO))
         udtM.intBGYO = 0    '商品とは別行
 
-        udtM.lngTANTO = CInt(strFields(9))
+        udtM.lngTANTO = CInt(strFields(Field_M.TANTO))
         udtM.intSIIRE = gobjSYOHN.mudtSYOHN(0).mintSIIRE
         udtM.intMAKER = gobjSYOHN.mudtSYOHN(0).mintMAKER
-        udtM.intBUMON = CInt(strFields(10))
-        udtM.intKYKSU = CInt(strFields(11))
+        udtM.intBUMON = CInt(strFields(Field_M.BUMON))
+        udtM.intKYKSU = CInt(strFields(Field_M.KYKSU))
 
         '過去の値(未使用:クエリ-時に使用)
         udtM.lngJan_Old = 0
@@ -68,12 +68,12 @@ Module mod売上共通
         udtM.decZDKEI_Old = 0
         udtM.decZUKEI_Old = 0
 
-        udtM.lngJAN = CLng(strFields(12))
-        udtM.intMIX = CInt(strFields(13))
+        udtM.lngJAN = CLng(strFields(Field_M.JAN))
+        udtM.intMIX = CInt(strFields(Field_M.MIX))
         udtM.intITAK = gobjSYOHN.mudtSYOHN(0).mintITAK
-        udtM.intTOKUBAI = CInt(strFields(14))
-        udtM.intTAXKUBN = CInt(strFields(15))
-        udtM.decKOSU = CDec(strFields(16))
+        udtM.intTOKUBAI = CInt(strFields(Field_M.TOKUBAI))
+        udtM.intTAXKUBN = CInt(strFields(Field_M.TAXKUBN))
+        udtM.decKOSU = CDec(strFields(Field_M.KOSU))
 
         '実績値
         udtM.decDKIN = gobjSYOHN.mudtSYOHN(0).mdecDKIN
@@ -81,8 +81,8 @@ Module mod売上共通
         udtM.decUKIN = gobjSYOHN.mudtSYOHN(0).mdecUKIN
         udtM.decUKINS = gobjSYOHN.mudtSYOHN(0).mdecUKINS
 
-        udtM.decURKIN = CDec(strFields(21))
-        udtM.decURKINS = CDec(strFields(22))
+        udtM.decURKIN = CDec(strFields(Field_M.URKIN))
+        udtM.decURKINS = CDec(strFields(Field_M.URKINS))
         ' Cost and selling totals use the master's unit prices times the file quantity. Only URKIN
         ' and URKINS come from the file.
         udtM.decDKEI = udtM.decDKIN * udtM.decKOSU
@@ -90,25 +90,25 @@ Module mod売上共通
         udtM.decUKEI = udtM.decUKIN * udtM.decKOSU
         udtM.decUKEIS = udtM.decUKINS * udtM.decKOSU
 
-        udtM.decURKEN = CDec(strFields(23))
-        If CDec(strFields(27)) = 0 Then
+        udtM.decURKEN = CDec(strFields(Field_M.URKEI))
+        If CDec(strFields(Field_M.NEBKS)) = 0 Then
             udtM.decURKEN = udtM.decUKEI
         End If
-        udtM.decURKES = CDec(strFields(24))
-        udtM.intNKUBN = CInt(strFields(25))
+        udtM.decURKES = CDec(strFields(Field_M.URKEIS))
+        udtM.intNKUBN = CInt(strFields(Field_M.NKUBN))
         ' This depends on URKEN having been set above. Catalogue total minus actual selling amount
         ' is the markdown.
         udtM.decNEBK = udtM.decUKEI - udtM.decURKEN
-        udtM.decNEBKS = CDec(strFields(27))
-        udtM.decSKEIANBN = CDec(strFields(28))
-        udtM.decMIXANBN = CDec(strFields(29))
-        udtM.decTAXANBN = CDec(strFields(30))
+        udtM.decNEBKS = CDec(strFields(Field_M.NEBKS))
+        udtM.decSKEIANBN = CDec(strFields(Field_M.SKEIANBN))
+        udtM.decMIXANBN = CDec(strFields(Field_M.MIXANBN))
+        udtM.decTAXANBN = CDec(strFields(Field_M.TAXANBN))
 
         '消化率・消化点・更新時間
-        udtM.intKYKSO = CDec(strFields(31))
-        ' Both fields are filled from field 31.
-        udtM.intKYKSO1 = CInt(strFields(31))
-        udtM.intUTIME = CInt(strFields(32))
+        udtM.intKYKSO = CDec(strFields(Field_M.KYKSO))
+        ' Both fields are filled from the KYKSO field.
+        udtM.intKYKSO1 = CInt(strFields(Field_M.KYKSO))
+        udtM.intUTIME = CInt(strFields(Field_M.UTIME))
         udtM.intZKOSIN = 0
 
         '実績より設定
@@ -152,9 +152,9 @@ Module mod売上共通
             'サイズ名 取得
             ReDim gobjBumon.mudtBUMON(0)
             ' This resets the department key again for the size name lookup. It uses the same
-            ' department as field 10.
+            ' department as the BUMON field.
             gobjBumon.mudtBUMON(0).mintKAISYA = gintIni会社
-            gobjBumon.mudtBUMON(0).mintCD = CInt(strFields(10))
+            gobjBumon.mudtBUMON(0).mintCD = CInt(strFields(Field_M.BUMON))
 
             blnName = gobjBumon.fnc部門_get
             If blnName = True Then
@@ -297,26 +297,26 @@ Module mod売上共通
         '　１．ヘッダＰのデータを設定
         '　２．最初のWriteの時にHULLのデータを設定
 
-        udtT.lngTANTO = CLng(strFields(10))
-        ' Totals records carry their values in fields 10 to 26. Header key fields 1 to 8 are read
+        udtT.lngTANTO = CLng(strFields(Field_G.TANTO))
+        ' Totals records carry their values in fields TANTO to DATA13. Header key fields S_DATE to DENP are read
         ' only for the first totals record.
-        udtT.intKYKSO = CInt(strFields(11))
-        udtT.intUTIME = CInt(strFields(12))
+        udtT.intKYKSO = CInt(strFields(Field_G.KYKSO))
+        udtT.intUTIME = CInt(strFields(Field_G.UTIME))
 
-        udtT.intDKUBN = CInt(strFields(13))
-        udtT.DecDATA1 = CDec(strFields(14))
-        udtT.DecDATA2 = CDec(strFields(15))
-        udtT.DecDATA3 = CDec(strFields(16))
-        udtT.DecDATA4 = CDec(strFields(17))
-        udtT.DecDATA5 = CDec(strFields(18))
-        udtT.DecDATA6 = CDec(strFields(19))
-        udtT.DecDATA7 = CDec(strFields(20))
-        udtT.DecDATA8 = CDec(strFields(21))
-        udtT.DecDATA9 = CDec(strFields(22))
-        udtT.DecDATA10 = CDec(strFields(23))
-        udtT.DecDATA11 = CDec(strFields(24))
-        udtT.DecDATA12 = CDec(strFields(25))
-        udtT.DecDATA13 = CDec(strFields(26))
+        udtT.intDKUBN = CInt(strFields(Field_G.DKUBN))
+        udtT.DecDATA1 = CDec(strFields(Field_G.DATA1))
+        udtT.DecDATA2 = CDec(strFields(Field_G.DATA2))
+        udtT.DecDATA3 = CDec(strFields(Field_G.DATA3))
+        udtT.DecDATA4 = CDec(strFields(Field_G.DATA4))
+        udtT.DecDATA5 = CDec(strFields(Field_G.DATA5))
+        udtT.DecDATA6 = CDec(strFields(Field_G.DATA6))
+        udtT.DecDATA7 = CDec(strFields(Field_G.DATA7))
+        udtT.DecDATA8 = CDec(strFields(Field_G.DATA8))
+        udtT.DecDATA9 = CDec(strFields(Field_G.DATA9))
+        udtT.DecDATA10 = CDec(strFields(Field_G.DATA10))
+        udtT.DecDATA11 = CDec(strFields(Field_G.DATA11))
+        udtT.DecDATA12 = CDec(strFields(Field_G.DATA12))
+        udtT.DecDATA13 = CDec(strFields(Field_G.DATA13))
         udtT.strMEMO1 = " "
         udtT.strMEMO2 = " "
 
@@ -327,11 +327,11 @@ Module mod売上共通
             ' Only the first totals record of a slip fills the shared header key. Later records
             ' leave it as set, so all rows of one slip share one key.
             With gobjURTZ.mudtKey
-                .intS_DATE = CInt(strFields(1))
-                .intTENPO = CInt(strFields(2))
-                .intREGNO = CInt(strFields(3))
-                .intKUBN = CInt(strFields(4))
-                .lngCCD = CLng(strFields(6))
+                .intS_DATE = CInt(strFields(Field_G.S_DATE))
+                .intTENPO = CInt(strFields(Field_G.TENPO))
+                .intREGNO = CInt(strFields(Field_G.REGNO))
+                .intKUBN = CInt(strFields(Field_G.KUBN))
+                .lngCCD = CLng(strFields(Field_G.CCD))
                 gobjKmf.mintKaisya = gintIni会社
                 ' The customer master is searched only for a positive CCD. If CCD is zero or less,
                 ' or no match is found, the raw CCD is stored as the customer.
@@ -340,8 +340,8 @@ Module mod売上共通
                 Else
                     .lngKYAKU = .lngCCD
                 End If
-                .intDDATE = CInt(strFields(7))
-                .intDENP = CInt(strFields(8))
+                .intDDATE = CInt(strFields(Field_G.DDATE))
+                .intDENP = CInt(strFields(Field_G.DENP))
             End With
 
         End If
