@@ -111,11 +111,11 @@ Public Class frmMT0103
             End     '強制終了
         End If
 
-        strDir = gstrAPL_PATH & "\Handy"
+        strDir = gstrAPL_PATH & C_DIR_HANDY
         If My.Computer.FileSystem.DirectoryExists(strDir) = False Then
             My.Computer.FileSystem.CreateDirectory(strDir)
         End If
-        strDir = gstrAPL_PATH & "\Handy\Data_Bak"
+        strDir = gstrAPL_PATH & C_DIR_HANDY & C_DIR_BACK
         If My.Computer.FileSystem.DirectoryExists(strDir) = False Then
             My.Computer.FileSystem.CreateDirectory(strDir)
         End If
@@ -178,8 +178,8 @@ Public Class frmMT0103
         Dim strBack As String
 
         'ログファイル書込 End
-        strFile = gstrAPL_PATH & "\Handy\Handy.Log"
-        strBack = gstrAPL_PATH & "\Handy\Data_Bak\Handy.Log"
+        strFile = gstrAPL_PATH & C_DIR_HANDY & "\" & C_FILE_LOG
+        strBack = gstrAPL_PATH & C_DIR_HANDY & C_DIR_BACK & "\" & C_FILE_LOG
         ' The log moves to Data_Bak once it passes 700 KB (716,800 bytes). The copy overwrites the
         ' earlier backup, so only one generation is kept.
         subCheckSize_Move(strFile, strBack, 700)
@@ -446,7 +446,7 @@ Public Class frmMT0103
         End If
 
         ' From here the work file HtALL.dat is loaded, not the received file itself.
-        strFileName = Application.StartupPath & "\Handy\HtALL.dat"
+        strFileName = Application.StartupPath & C_DIR_HANDY & "\" & C_FILE_HTALL
         If My.Computer.FileSystem.FileExists(strFileName) = False Then
             Exit Sub
         End If
@@ -1099,7 +1099,7 @@ Public Class frmMT0103
         Dim strErrFile As String = ""
         Dim strLine As String = ""
 
-        strErrFile = gstrAPL_PATH & "\Handy\HtErr.dat"
+        strErrFile = gstrAPL_PATH & C_DIR_HANDY & "\" & C_FILE_HT_ERR
 
         ' One CSV line holds the ten fields, the message, the shop name and the product name. It
         ' is appended in the system default code page, and the file is created on first use.
@@ -1118,7 +1118,7 @@ Public Class frmMT0103
         Dim strErrFile As String = ""
         Dim strLine As String = ""
 
-        strErrFile = gstrAPL_PATH & "\Handy\HtBaihen.dat"
+        strErrFile = gstrAPL_PATH & C_DIR_HANDY & "\" & C_FILE_BAIHEN
         strLine = fncMake1Line(strRowData)
         My.Computer.FileSystem.WriteAllText(strErrFile, strLine & vbNewLine, True, System.Text.Encoding.Default)
 
@@ -1130,14 +1130,14 @@ Public Class frmMT0103
     Private Sub subSyori_Handy(ByVal blnBeforeQuit As Boolean)
 
         Dim ii As Integer
-        Dim ary(64) As String
+        Dim ary(C_MAX_HHT) As String
         Dim intCnt As Integer
         Dim roColDir As System.Collections.ObjectModel.ReadOnlyCollection(Of String)
         Dim diInf As System.IO.DirectoryInfo
 
         Dim aryT() As String
 
-        Dim strDir As String = gstrAPL_PATH & "\Handy"
+        Dim strDir As String = gstrAPL_PATH & C_DIR_HANDY
 
         ' intCnt ends as the index of the last IP folder found, or -1 when there is none.
         intCnt = -1
@@ -1152,7 +1152,7 @@ Public Class frmMT0103
                 If blnBeforeQuit Then
                     '終了直前のとき
                     '古いﾌｧｲﾙを消去する
-                    subDeleteOldFile(eDir & "\Data_Bak\")
+                    subDeleteOldFile(eDir & C_DIR_BACK & "\")
                 End If
             End If
         Next

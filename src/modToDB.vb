@@ -194,7 +194,7 @@ Module modToDB
 	''' <remarks></remarks>
 	Public Sub subReMakeToNewFormat(ByVal blnMode As Boolean, ByVal strFileName_S As String)
 		'ファイル名(ファイルフルパス)
-		Dim strFileName_S_Temp As String = Application.StartupPath & "\Handy\Temp.HTALL"
+		Dim strFileName_S_Temp As String = Application.StartupPath & C_DIR_HANDY & "\Temp.HTALL"
 		' The output is opened in Append mode, so a leftover temp file would end up at the front
 		' of the result.
 		If My.Computer.FileSystem.FileExists(strFileName_S_Temp) Then
@@ -234,7 +234,7 @@ Module modToDB
 		subMoveToBackDir(strFileName_S)
 		' An empty result is not renamed. The renamed file stays in the Handy folder as HtALL.dat.
 		If 0 < My.Computer.FileSystem.GetFileInfo(strFileName_S_Temp).Length Then
-			My.Computer.FileSystem.RenameFile(strFileName_S_Temp, "HtALL.dat")
+			My.Computer.FileSystem.RenameFile(strFileName_S_Temp, C_FILE_HTALL)
 		End If
 		
 	End Sub

@@ -55,7 +55,7 @@ Module mod売上HT
                     ' Width is checked in Shift_JIS bytes rather than in characters.
                     intKetasu = System.Text.Encoding.GetEncoding("Shift_JIS").GetByteCount(strLine)
 
-                    If intKetasu <> 113 Then
+                    If intKetasu <> C_URI_KETA Then
 
                         strErrmsg = "●異常売上ﾃﾞｰﾀ。１行の桁数が不正、  桁数=" & CStr(intKetasu) & "  ﾌｧｲﾙ名=" & strFile
                         subPutLog(strErrmsg)
@@ -87,7 +87,7 @@ Module mod売上HT
                         ' Runs after the block above, so a "71"-"73" line matches neither case
                         ' here.
                         Select Case str1till2
-                            Case "60"
+                            Case C_URIAGE_MEISAI
                                 '「明細行」
 
                                 fncSetFieldMeisai(strLine, strFields)
@@ -144,7 +144,7 @@ Module mod売上HT
                                 dec小計値引前_合計額 = 0
                                 str小計値引区分 = "0"
 
-                            Case "61"
+                            Case C_URIAGE_GOUKEI
                                 '「合計行」
                                 '明細行 且つ 異なる伝票番号の場合
                                 If blnIsMeisai AndAlso dbl明細伝票番号 <> strLine.Substring(9, 4) Then
@@ -710,7 +710,7 @@ Module mod売上HT
         Dim strBakDirFolder As String
 
         udtFileInfo = My.Computer.FileSystem.GetFileInfo(strFileName)
-        strBakDirFolder = udtFileInfo.DirectoryName & "\Data_Bak"
+        strBakDirFolder = udtFileInfo.DirectoryName & C_DIR_BACK
 
         If My.Computer.FileSystem.DirectoryExists(strBakDirFolder) = False Then
             My.Computer.FileSystem.CreateDirectory(strBakDirFolder)

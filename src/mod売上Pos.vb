@@ -28,7 +28,7 @@ Module mod売上Pos
                 Else   '正常処理
 
                     Select Case strFields(Field_M.D_KUBN)
-                        Case "60"
+                        Case C_URIAGE_MEISAI
 
                             If fncSetMeisaiData(strFields, mlstM) Then
 
@@ -48,7 +48,7 @@ Module mod売上Pos
                                 End If
                             End If
 
-                        Case "61"
+                        Case C_URIAGE_GOUKEI
                             subSetGoukeiData(strFields, mlstT)
                             If strFields(Field_G.FLG_END) = C_GOUKEI_END Then
                                 subCheckInsert(strFileName)
