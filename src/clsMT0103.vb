@@ -153,7 +153,7 @@ Friend Module mod移動
                                       ByVal udtSYOHN As clsSYOHN.mclsSYOHN.Data) As Integer
 
         Dim intRet As Integer           '戻り値用
-        Dim objRet As Boolean
+        Dim blnRet As Boolean
         Dim intCnt As Integer
         Dim intI As Integer           'ループ用
         Dim udtMB As clsIDOT.ClsIDOT.Data_M
@@ -186,11 +186,11 @@ Friend Module mod移動
                 .mudtSYOHN(0).mintTENPO = CType(udtSYOHN.mintTENPO, Short)
                 .mudtSYOHN(0).mlngCD = gobjSETMF.mudtSETMF(intI).mlngJAN
             End With
-            objRet = gobjSYOHN.fnc商品_get()
+            blnRet = gobjSYOHN.fnc商品_get()
 
             ' In this transfer version, a component whose product lookup fails adds no component
             ' line.
-            If objRet = True Then
+            If blnRet = True Then
 
                 udtMB.intLine = udtM.intLine
                 udtMB.intMKUBN = gobjSYOHN.mudtSYOHN(0).mintSETKUB
@@ -261,29 +261,29 @@ Friend Module mod移動
             .mintMB_udt_Max = gobjIDOTZ.mudtMB.Length - 1
         End With
 
-        Dim intRet As Boolean
+        Dim blnRet As Boolean
         '3回までリトライ
         For i = 1 To 3
             '--- Insert処理 ---
-            intRet = gobjIDOTZ.FncIdotz_Insert_Syori
+            blnRet = gobjIDOTZ.FncIdotz_Insert_Syori
             ' There are at most three attempts, with a 5-second wait between them, so up to 10
             ' seconds of waiting in total. On a final failure the loop exits with i still at 3, so
             ' the log shows 3, not 4.
-            If intRet = True Then Exit For
+            If blnRet = True Then Exit For
             If i = 3 Then Exit For
             '5秒待ち
             System.Threading.Thread.CurrentThread.Sleep(5000)
         Next
 
         '2004.03.04 追加START　-------------------------------
-        If intRet Then
+        If blnRet Then
             ' Rows are flagged only when the insert succeeds. On failure the failure counter grows
             ' by the number of detail lines, not counting component lines.
             fncReWriteFlg_C(mlstRecNum)
         Else
             gint書込失敗件数 = gint書込失敗件数 + gobjIDOTZ.mintM_udt_Max
         End If
-        subPutLog("移動Insert Ret=" & intRet.ToString & "  リトライ回数=" & i.ToString & _
+        subPutLog("移動Insert Ret=" & blnRet.ToString & "  リトライ回数=" & i.ToString & _
                   "  明細件数=" & gobjIDOTZ.mintM_udt_Max.ToString & "  バラ件数=" & gobjIDOTZ.mintMB_udt_Max.ToString)
         '2004.03.04 追加 End　--------------------------------
 
@@ -291,7 +291,7 @@ Friend Module mod移動
 
         ' The lists are cleared after either outcome, so a slip that failed is not kept for
         ' another attempt.
-        Return intRet
+        Return blnRet
 
     End Function
 
@@ -324,7 +324,7 @@ Friend Module mod返品
     '==============================================================================
     Public Function fncAdd返品明細(ByVal strRowData() As String, _
                                       ByVal udtSYOHN As clsSYOHN.mclsSYOHN.Data) As Integer
-        Dim objRet As Boolean           '戻り値用
+        Dim blnRet As Boolean           '戻り値用
         Dim intRet As Integer           '戻り値用
         Dim udtM As clsSITZ.ClsSITZ.Data_M
         Dim str1Line As String          '１行改行文字付文字列
@@ -359,9 +359,9 @@ Friend Module mod返品
         gobjSIIRE.mudtSIIRE = New clsSIIRE.mclsSIIRE.Data(0) {}
         gobjSIIRE.mudtSIIRE(0).mintKAISYA = gintIni会社
         gobjSIIRE.mudtSIIRE(0).mintCD = intSIIRE
-        objRet = gobjSIIRE.fnc仕入先_get()
+        blnRet = gobjSIIRE.fnc仕入先_get()
         ' A supplier that cannot be read returns -2, and the caller discards the row.
-        If objRet = False Then
+        If blnRet = False Then
             Return -2
         End If
 
@@ -374,8 +374,8 @@ Friend Module mod返品
                 gobjBumon.mudtBUMON = New clsBUMON.mclsBUMON.Data(0) {}
                 gobjBumon.mudtBUMON(0).mintKAISYA = gintIni会社
                 gobjBumon.mudtBUMON(0).mintCD = udtSYOHN.mintBUMON
-                objRet = gobjBumon.fnc部門_get()
-                If objRet = False Then
+                blnRet = gobjBumon.fnc部門_get()
+                If blnRet = False Then
                     Return -3
                 End If
                 udtSYOHN.mintSIRTAX = gobjBumon.mudtBUMON(0).mintSIRTAX
@@ -462,7 +462,7 @@ Friend Module mod返品
     Private Function fncAdd返品バラ(ByVal udtM As clsSITZ.ClsSITZ.Data_M, _
                                       ByVal udtSYOHN As clsSYOHN.mclsSYOHN.Data) As Integer
 
-        Dim objRet As Boolean           '戻り値用
+        Dim blnRet As Boolean           '戻り値用
         Dim intRet As Integer           '戻り値用
         Dim intCnt As Integer
         Dim intI As Integer           'ループ用
@@ -494,9 +494,9 @@ Friend Module mod返品
                 .mudtSYOHN(0).mintTENPO = CType(udtSYOHN.mintTENPO, Short)
                 .mudtSYOHN(0).mlngCD = gobjSETMF.mudtSETMF(intI).mlngJAN
             End With
-            objRet = gobjSYOHN.fnc商品_get()
+            blnRet = gobjSYOHN.fnc商品_get()
 
-            If objRet = True Then
+            If blnRet = True Then
 
                 udtMB.intLine = udtM.intLine
                 udtMB.intMKUBN = gobjSYOHN.mudtSYOHN(0).mintSETKUB
@@ -573,35 +573,35 @@ Friend Module mod返品
             .mintMB_udt_Max = gobjSITZ.mudtMB.Length - 1
         End With
 
-        Dim intRet As Boolean
+        Dim blnRet As Boolean
 
         '3回までリトライ
         For i = 1 To 3
             '--- Insert処理 ---
-            intRet = gobjSITZ.FncSITZ_Insert_Syori
+            blnRet = gobjSITZ.FncSITZ_Insert_Syori
             ' There are at most three attempts with 5-second waits between them. On a final
             ' failure the log shows 3.
-            If intRet = True Then Exit For
+            If blnRet = True Then Exit For
             If i = 3 Then Exit For
             '5秒待ち
             System.Threading.Thread.CurrentThread.Sleep(5000)
         Next
         '2004.02.24 追加START　--------------------------
-        If intRet Then
+        If blnRet Then
             ' Rows are flagged only after a successful insert. A failure adds the detail line
             ' count to the failure counter.
             fncReWriteFlg_C(mlstRecNum)
         Else
             gint書込失敗件数 = gint書込失敗件数 + gobjSITZ.mintM_udt_Max
         End If
-        subPutLog("返品Insert Ret=" & intRet.ToString & "  リトライ回数=" & i.ToString & _
+        subPutLog("返品Insert Ret=" & blnRet.ToString & "  リトライ回数=" & i.ToString & _
                   "  明細件数=" & gobjSITZ.mintM_udt_Max.ToString & "  バラ件数=" & gobjSITZ.mintMB_udt_Max.ToString)
         '2004.02.24 追加 End　--------------------------
 
         mod仕入.subClearT()
         subClear返品()
 
-        Return intRet
+        Return blnRet
 
     End Function
 

@@ -229,7 +229,7 @@ Public Class frmMT0103
         Dim ioEncode As Encoding = Encoding.GetEncoding(INI_Char)
         Dim mSz As New XmlSerializer(GetType(HandyIni))
         '       ------------------------
-        Dim int总桁数 As Integer = 0    '@@@@@ 1.0.4.8 
+        Dim int総桁数 As Integer = 0    '@@@@@ 1.0.4.8 
 
         Dim strIniPath As String = My.Application.Info.DirectoryPath & "\INI\Handy.xml"
 
@@ -280,18 +280,18 @@ Public Class frmMT0103
         End If
 
         ' 桁数 ﾃﾞｰﾀｾｯﾄ 
-        int总桁数 += CInt(Me.gudtMyIni.Xml桁数_区分)
-        int总桁数 += CInt(Me.gudtMyIni.Xml桁数_店番)
-        int总桁数 += CInt(Me.gudtMyIni.Xml桁数_号機)
-        int总桁数 += CInt(Me.gudtMyIni.Xml桁数_汎用)
-        int总桁数 += CInt(Me.gudtMyIni.Xml桁数_JAN)
-        int总桁数 += CInt(Me.gudtMyIni.Xml桁数_数量)
-        int总桁数 += CInt(Me.gudtMyIni.Xml桁数_日付)
-        int总桁数 += CInt(Me.gudtMyIni.Xml桁数_時刻)
-        int总桁数 += CInt(Me.gudtMyIni.Xml桁数_担当)
-        int总桁数 += CInt(Me.gudtMyIni.Xml桁数_仕入先)
+        int総桁数 += CInt(Me.gudtMyIni.Xml桁数_区分)
+        int総桁数 += CInt(Me.gudtMyIni.Xml桁数_店番)
+        int総桁数 += CInt(Me.gudtMyIni.Xml桁数_号機)
+        int総桁数 += CInt(Me.gudtMyIni.Xml桁数_汎用)
+        int総桁数 += CInt(Me.gudtMyIni.Xml桁数_JAN)
+        int総桁数 += CInt(Me.gudtMyIni.Xml桁数_数量)
+        int総桁数 += CInt(Me.gudtMyIni.Xml桁数_日付)
+        int総桁数 += CInt(Me.gudtMyIni.Xml桁数_時刻)
+        int総桁数 += CInt(Me.gudtMyIni.Xml桁数_担当)
+        int総桁数 += CInt(Me.gudtMyIni.Xml桁数_仕入先)
         ' The sum is the field width without the flag character; a sum of 59 shows as 59桁モード.
-        Return int总桁数 '@@@@@ 1.0.4.8-------------------------End----------
+        Return int総桁数 '@@@@@ 1.0.4.8-------------------------End----------
 
     End Function
 
@@ -559,21 +559,21 @@ Public Class frmMT0103
         ProgressBar1.Maximum = mlngRecCount + 1
         ProgressBar1.Visible = True
 
-        Dim chrData As String
+        Dim strData As String
         For ii = 1 To mlngRecCount
-            chrData = Space(intRecordLength)
+            strData = Space(intRecordLength)
 
-            FileGet(gintFileNum, chrData, ii, True)
+            FileGet(gintFileNum, strData, ii, True)
 
             'ﾌﾗｸﾞ桁(1桁)をみてB,C,E,ｽﾍﾟｰｽ?
             glngNowRecNum = ii
             ' Only rows flagged A or B are loaded. C and E rows were settled by fncReWriteFlg_B_E
             ' on an earlier pass and are passed over, so a retried file does not reload them. Any
             ' other flag stops the whole file.
-            Select Case chrData.Substring(0, 1)
+            Select Case strData.Substring(0, 1)
                 Case "A", "B"
                     mint対象件数 += 1
-                    subToArrayHtFormat(chrData, strRowData)
+                    subToArrayHtFormat(strData, strRowData)
                     '仕入、返品、棚卸、売変 処理
                     subCheckDbInsert(strRowData)
 
@@ -596,7 +596,7 @@ Public Class frmMT0103
                 Case Else
                     mint対象件数 += 1
                     strRtMsg = "不正な受信データです、処理を中止します。"
-                    subPutLog(strRtMsg & " Line=" & chrData)
+                    subPutLog(strRtMsg & " Line=" & strData)
                     Exit For    '強制終了
             End Select
 
@@ -816,9 +816,9 @@ Public Class frmMT0103
         Dim blnRet As Boolean
 
         Dim intRet As Integer = 0   'Retをｾｯﾄするかどうか(0:ret | -1:ret=-1 | -2:ret=-2)
-        Dim i10枚目 As Integer
+        Dim intJAN_Flag As Integer
 
-        Dim ii As Integer
+        Dim intErrField As Integer
 
         Dim intKubun As Integer
         Dim intTenpo As Integer
@@ -827,8 +827,8 @@ Public Class frmMT0103
         Dim strNMzaiko As String = ""
         Dim strWork As String = ""
 
-        i10枚目 = 0
-        ii = 0
+        intJAN_Flag = 0
+        intErrField = 0
 
         strBikou = ""
 
@@ -842,8 +842,8 @@ Public Class frmMT0103
 
         strWork = strRowData(HtFldNum.区分)
 
-        i10枚目 = 0
-        ii = 0
+        intJAN_Flag = 0
+        intErrField = 0
 
         '企業判定---------------------------------------------------
         'Begin----------------------------------------------------------------------
@@ -869,10 +869,10 @@ Public Class frmMT0103
             mint内容不正件数 += 1
 
             ' For classes 10, 11 and 20, an unknown shop is logged and counted but the row goes on
-            ' with ii = 2. Every other class is rejected here.
+            ' with intErrField = 2. Every other class is rejected here.
             If strWork = "20" Or strWork = "10" Or strWork = "11" Then
                 '棚卸の商品登録チェックをしない　Checkも行わない @@@1.0.4.0
-                ii = 2
+                intErrField = 2
             Else
                 Return -2
             End If
@@ -910,28 +910,28 @@ Public Class frmMT0103
                         '店舗に合った商品がない場合は、商品M(TENPO=0)を検索する。
                         gobjSYOHN.mudtSYOHN(0).mintTENPO = 0
                         blnRet = gobjSYOHN.fnc商品_get()
-                        ' i10枚目 = 2 records that the product came from the TENPO 0 record and is
+                        ' intJAN_Flag = 2 records that the product came from the TENPO 0 record and is
                         ' passed on to fncAdd棚卸明細.
                         If blnRet Then
                             '商品見つける 2
-                            i10枚目 = 2
+                            intJAN_Flag = 2
                         Else
                             '商品見つけれ無い 1
-                            If ii = 0 Then
+                            If intErrField = 0 Then
                                 ' Skipped when the shop was already reported for this row, so one
                                 ' row adds at most one such error line.
                                 strBikou += "　／商品未登録"
                                 subAppendErrFile(strRowData, "　／商品未登録", strNMzaiko, " ")
                                 mint内容不正件数 += 1
                             End If
-                            ii = 1
+                            intErrField = 1
                         End If
                     Else
                         strBikou += "　／商品未登録"
                         subAppendErrFile(strRowData, "　／商品未登録", strNMzaiko, " ")
                         mint内容不正件数 += 1
                         If strRowData(HtFldNum.区分) = "20" Then
-                            ii = 1
+                            intErrField = 1
                         Else
                             Return -2
                         End If
@@ -944,7 +944,7 @@ Public Class frmMT0103
         ' 30. A negative return flags it E. -2 marks rejections reported in this function.
         Select Case strWork
             Case "10", "11"
-                intRet = fncAdd棚卸明細(strRowData, gobjSYOHN.mudtSYOHN(0), mint棚卸行番号, i10枚目, ii)
+                intRet = fncAdd棚卸明細(strRowData, gobjSYOHN.mudtSYOHN(0), mint棚卸行番号, intJAN_Flag, intErrField)
                 If intRet = -1 Then
                     'ｲﾝｻｰﾄする明細行が無い　バラ商品無し
                     subAppendErrFile(strRowData, "　／バラ商品未登録", strNMzaiko, " ")
@@ -1195,13 +1195,13 @@ Public Class frmMT0103
 
     Private Sub Syori_RcvFile(ByVal strDir As String, ByVal strFileType As String)
 
-        Dim roColDir As System.Collections.ObjectModel.ReadOnlyCollection(Of String)
+        Dim roColFile As System.Collections.ObjectModel.ReadOnlyCollection(Of String)
         Dim aryDirs() As String
 
         aryDirs = strDir.Split("."c)
 
         ' Only the first matching file is handled per call; the rest wait for later passes.
-        roColDir = My.Computer.FileSystem.GetFiles(strDir, FileIO.SearchOption.SearchTopLevelOnly, strFileType)
+        roColFile = My.Computer.FileSystem.GetFiles(strDir, FileIO.SearchOption.SearchTopLevelOnly, strFileType)
 
         Me.lblCircle.ForeColor = Color.Red
         Me.lblAccess1.Text = "ＩＰ"
@@ -1210,15 +1210,15 @@ Public Class frmMT0103
         Me.lblTenpo.Text = aryDirs(aryDirs.Length - 1)
         Me.lblCircle.Refresh()
 
-        If roColDir.Count > 0 Then
+        If roColFile.Count > 0 Then
             Select Case strFileType.ToUpper
                 Case "*URISEND.DAT", "*URI.DAT"
                     '売上ﾃﾞｰﾀの場合　売上専用のHT.xml,fncReadHandyIniの桁数で処理
-                    Call Syori_UriageHT(roColDir(0))
+                    Call Syori_UriageHT(roColFile(0))
 
                 Case "*HT.DAT"
                     '棚卸、発注、仕入、返品、移動の場合
-                    Call Syori_HTdat(roColDir(0))
+                    Call Syori_HTdat(roColFile(0))
 
                 Case Else
 

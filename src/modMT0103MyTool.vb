@@ -147,7 +147,7 @@ Module modMT0103MyTool
         ' Windows default. Returns "" when none of these is found, for example when no printers
         ' are installed.
         Dim strDefaultPrinterName As String = ""
-        Dim fndIniPrinter As Boolean = False
+        Dim blnIniPrinter As Boolean = False
         Dim objPI As System.Drawing.Printing.PrinterSettings
 
         objPI = New System.Drawing.Printing.PrinterSettings
@@ -166,7 +166,7 @@ Module modMT0103MyTool
             End If
 
             If sPrinter = gstrIniプリンター Then
-                fndIniPrinter = True
+                blnIniPrinter = True
             End If
 
 
@@ -175,7 +175,7 @@ Module modMT0103MyTool
             End If
         Next sPrinter
 
-        If fndIniPrinter = True Then
+        If blnIniPrinter = True Then
             Return gstrIniプリンター
         Else
             Return strDefaultPrinterName
@@ -191,15 +191,15 @@ Module modMT0103MyTool
     Public Function fncCheckNothing(ByVal objValue As Object) As String
         ' Nothing gives "0", but an empty string stays "". Commas and backslashes are removed, so
         ' "1,234" gives "1234".
-        Dim stdWork As String = ""
+        Dim strWork As String = ""
 
         If objValue Is Nothing Then
             Return "0"
         End If
-        stdWork = Replace(objValue.ToString, ",", "")
-        stdWork = Replace(stdWork, "\", "")
+        strWork = Replace(objValue.ToString, ",", "")
+        strWork = Replace(strWork, "\", "")
 
-        Return stdWork
+        Return strWork
 
     End Function
 

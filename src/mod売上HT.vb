@@ -25,7 +25,7 @@ Module mod売上HT
         Dim intIdx As Integer
         Dim strFields(32) As String
         Dim strLine As String = ""
-        Dim dbl明細伝票番号 As String = ""
+        Dim str明細伝票番号 As String = ""
         blnIsMeisai = False
         dec小計値引額 = 0
         dec小計値引後_合計額 = 0
@@ -46,11 +46,11 @@ Module mod売上HT
         mlstT.Clear()
 
         Try
-            Using tmpSiiredatafile As New System.IO.StreamReader(strFileName, System.Text.Encoding.Default)
+            Using tmpUriagedatafile As New System.IO.StreamReader(strFileName, System.Text.Encoding.Default)
 
-                While tmpSiiredatafile.Peek <> -1
+                While tmpUriagedatafile.Peek <> -1
 
-                    strLine = tmpSiiredatafile.ReadLine
+                    strLine = tmpUriagedatafile.ReadLine
 
                     ' Width is checked in Shift_JIS bytes rather than in characters.
                     intKetasu = System.Text.Encoding.GetEncoding("Shift_JIS").GetByteCount(strLine)
@@ -95,15 +95,15 @@ Module mod売上HT
                                 ' The slip number is at positions 9-12. A new number before any
                                 ' total line means the previous slip had no total, so it is logged
                                 ' and written as it stands.
-                                If blnIsMeisai AndAlso dbl明細伝票番号 <> strFields(Field_M.DENP) Then
-                                    strErrmsg = "●異常売上ﾃﾞｰﾀ。合計行なしで異なる伝票番号の明細行となる、  伝票番号=" & dbl明細伝票番号 & "  ﾌｧｲﾙ名=" & strFile
+                                If blnIsMeisai AndAlso str明細伝票番号 <> strFields(Field_M.DENP) Then
+                                    strErrmsg = "●異常売上ﾃﾞｰﾀ。合計行なしで異なる伝票番号の明細行となる、  伝票番号=" & str明細伝票番号 & "  ﾌｧｲﾙ名=" & strFile
                                     subPutLog(strErrmsg)
                                     frmMT0103.lblUriResult.Text = strErrmsg
 
                                     subCheckExistsInsert(strFile, mlstM, mlstBara, mlstT, False)
                                 End If
 
-                                dbl明細伝票番号 = strFields(Field_M.DENP)
+                                str明細伝票番号 = strFields(Field_M.DENP)
                                 blnIsMeisai = True
 
                                 ' A False result is logged as a missing product or department
@@ -118,7 +118,7 @@ Module mod売上HT
 
                                         If intIdx < 0 Then
                                             strErrmsg = "●異常売上ﾃﾞｰﾀ。バラ商品情報 無し。  JAN=" & strFields(Field_M.JAN) & _
-                                                                  "  部門番号=" & strFields(Field_M.BUMON) & "  伝票番号=" & dbl明細伝票番号 & _
+                                                                  "  部門番号=" & strFields(Field_M.BUMON) & "  伝票番号=" & str明細伝票番号 & _
                                                                   "  ﾌｧｲﾙ名=" & strFile
 
                                             subPutLog(strErrmsg)
@@ -129,7 +129,7 @@ Module mod売上HT
                                     End If
                                 Else
                                     strErrmsg = "●異常売上ﾃﾞｰﾀ。商品ｺｰﾄﾞ 又は 部門ｺｰﾄﾞ 無し。  JAN=" & strFields(Field_M.JAN) & _
-                                                           "  部門番号=" & strFields(Field_M.BUMON) & "  伝票番号=" & dbl明細伝票番号 & _
+                                                           "  部門番号=" & strFields(Field_M.BUMON) & "  伝票番号=" & str明細伝票番号 & _
                                                            "  ﾌｧｲﾙ名=" & strFile
 
                                     subPutLog(strErrmsg)
@@ -147,8 +147,8 @@ Module mod売上HT
                             Case C_URIAGE_GOUKEI
                                 '「合計行」
                                 '明細行 且つ 異なる伝票番号の場合
-                                If blnIsMeisai AndAlso dbl明細伝票番号 <> strLine.Substring(9, 4) Then
-                                    strErrmsg = "●異常売上ﾃﾞｰﾀ。異なる伝票番号の合計行となる、  伝票番号=" & dbl明細伝票番号 & "  ﾌｧｲﾙ名=" & strFile
+                                If blnIsMeisai AndAlso str明細伝票番号 <> strLine.Substring(9, 4) Then
+                                    strErrmsg = "●異常売上ﾃﾞｰﾀ。異なる伝票番号の合計行となる、  伝票番号=" & str明細伝票番号 & "  ﾌｧｲﾙ名=" & strFile
                                     subPutLog(strErrmsg)
                                     frmMT0103.lblUriResult.Text = strErrmsg
 
@@ -160,7 +160,7 @@ Module mod売上HT
                                     str小計値引区分 = "0"
                                 End If
 
-                                dbl明細伝票番号 = strLine.Substring(9, 4)
+                                str明細伝票番号 = strLine.Substring(9, 4)
                                 blnIsMeisai = True
 
 
@@ -265,27 +265,27 @@ Module mod売上HT
     Public Function fncSetFieldMeisai(ByVal str1Line As String, ByVal strFields() As String) As Decimal
         Dim dec売価合計額 As Decimal
         Dim dec小計計上金額 As Decimal
-        Dim dblKOSU As Decimal
+        Dim decKOSU As Decimal
         Dim decTanka As Decimal
-        Dim tmp_SiiredataIntCode As Integer
+        Dim intBUMON As Integer
 
         ' 数量の取得
         dec売価合計額 = CDec(str1Line.Substring(55, 9))
         dec小計計上金額 = CDec(str1Line.Substring(78, 9))
-        dblKOSU = CDec(str1Line.Substring(50, 5))
+        decKOSU = CDec(str1Line.Substring(50, 5))
 
         decTanka = 0
 
-        Dim dbl明細計上金額 As Decimal = 0
+        Dim dec明細計上金額 As Decimal = 0
 
-        tmp_SiiredataIntCode = CInt(str1Line.Substring(46, 4))
+        intBUMON = CInt(str1Line.Substring(46, 4))
 
         '単価
-        If dblKOSU <> 0 Then
+        If decKOSU <> 0 Then
             ' The net amount is the sales total (55-63) minus the subtotal amount (78-86), e.g.
             ' (1000 - 100) / 3 = 300. A quantity of 0 leaves the unit price at 0 instead of
             ' dividing by zero.
-            decTanka = (dec売価合計額 - dec小計計上金額) / dblKOSU
+            decTanka = (dec売価合計額 - dec小計計上金額) / decKOSU
         End If
 
         strFields(Field_M.D_KUBN) = str1Line.Substring(0, 2)
@@ -298,7 +298,7 @@ Module mod売上HT
         strFields(Field_M.DENP) = str1Line.Substring(9, 4)
         strFields(Field_M.GYO) = str1Line.Substring(13, 4)
         strFields(Field_M.TANTO) = str1Line.Substring(72, 5)
-        strFields(Field_M.BUMON) = tmp_SiiredataIntCode.ToString
+        strFields(Field_M.BUMON) = intBUMON.ToString
         strFields(Field_M.KYKSU) = "1"
         strFields(Field_M.JAN) = str1Line.Substring(17, 13)
         strFields(Field_M.MIX) = str1Line.Substring(93, 3)         '57SYOHI
@@ -341,12 +341,12 @@ Module mod売上HT
         ' For flag "1" lines, URKEI and URKIN are overwritten with the tax-excluded amount and
         ' its per-unit floor. URKEIS and URKINS keep the tax-included values.
         If strFields(Field_M.TAXKUBN) = "1" Then
-            decKINGAKU = fncGet税抜額(dec売価合計額 - dec小計計上金額, gint端数処理, tmp_SiiredataIntCode)
+            decKINGAKU = fncGet税抜額(dec売価合計額 - dec小計計上金額, gint端数処理, intBUMON)
 
             dec単価 = 0
 
-            If dblKOSU <> 0 Then
-                dec単価 = Int(decKINGAKU / dblKOSU)
+            If decKOSU <> 0 Then
+                dec単価 = Int(decKINGAKU / decKOSU)
             End If
 
             strFields(Field_M.URKEI) = decKINGAKU.ToString
@@ -354,10 +354,10 @@ Module mod売上HT
         End If
 
         If strFields(Field_M.TAXKUBN) = "2" Then
-            dbl明細計上金額 = dec売価合計額 - dec小計計上金額
+            dec明細計上金額 = dec売価合計額 - dec小計計上金額
         End If
 
-        fncSetFieldMeisai = dbl明細計上金額
+        fncSetFieldMeisai = dec明細計上金額
 
     End Function
 

@@ -15,13 +15,13 @@ Module mod売上Pos
 
 
         ' Encoding.Default is the system ANSI code page; fields are split on commas only.
-        Using tmpSiiredatafile As New Microsoft.VisualBasic.FileIO.TextFieldParser(strFileName, System.Text.Encoding.Default)
+        Using tmpUriagedatafile As New Microsoft.VisualBasic.FileIO.TextFieldParser(strFileName, System.Text.Encoding.Default)
 
-            tmpSiiredatafile.SetDelimiters(strDelim)
+            tmpUriagedatafile.SetDelimiters(strDelim)
 
-            While tmpSiiredatafile.EndOfData = False
+            While tmpUriagedatafile.EndOfData = False
 
-                strFields = tmpSiiredatafile.ReadFields
+                strFields = tmpUriagedatafile.ReadFields
 
                 If strFields(Field_M.KUBN) <> C_KUBN_URIAGE Then
 
