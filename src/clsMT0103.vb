@@ -108,7 +108,7 @@ Friend Module mod移動
         udtM.intJAN_Out_Flag = 0
         udtM.intJAN_In_Flag = 0
 
-        gobjSYOHN.mintKaisya = CType(gintIni会社, Short)
+        gobjSYOHN.mintKaisya = gintIni会社
         gobjSYOHN.mintTenpo = intTEN2
         gobjSYOHN.mlngCd = udtM.lngJAN
         ' A product that fails the check at the intTEN2 store is flagged with In flag 2. If the
@@ -124,11 +124,11 @@ Friend Module mod移動
         Select Case udtSYOHN.mintSETKUB
             ' Only set kind 1 expands into component lines. Kinds 9 and 2, and any other value,
             ' add just the parent line.
-            Case Is = 9
-            Case Is = 1
+            Case 9
+            Case 1
                 intRet = fncAdd移動バラ(udtM, udtSYOHN)
 
-            Case Is = 2
+            Case 2
         End Select
 
         ' A negative result drops the row entirely. No detail line is added and no record number
@@ -154,13 +154,11 @@ Friend Module mod移動
 
         Dim intRet As Integer           '戻り値用
         Dim blnRet As Boolean
-        Dim intCnt As Integer
         Dim intI As Integer           'ループ用
         Dim udtMB As clsIDOT.ClsIDOT.Data_M
 
         '初期化
         udtMB = New clsIDOT.ClsIDOT.Data_M
-        intCnt = 0
 
         '商品セットデータ取り込み
         With gobjSETMF
@@ -182,8 +180,8 @@ Friend Module mod移動
 
             gobjSYOHN.sub商品_Clear_All()
             With gobjSYOHN
-                .mudtSYOHN(0).mintKAISYA = CType(gintIni会社, Short)
-                .mudtSYOHN(0).mintTENPO = CType(udtSYOHN.mintTENPO, Short)
+                .mudtSYOHN(0).mintKAISYA = gintIni会社
+                .mudtSYOHN(0).mintTENPO = udtSYOHN.mintTENPO
                 .mudtSYOHN(0).mlngCD = gobjSETMF.mudtSETMF(intI).mlngJAN
             End With
             blnRet = gobjSYOHN.fnc商品_get()
@@ -253,8 +251,8 @@ Friend Module mod移動
         gobjIDOTZ.mudtKey = mudtKey
 
         With gobjIDOTZ
-            .mintTNMTNO = CType(gintIni端末, Short)
-            .mintKaisya = CType(gintIni会社, Short)
+            .mintTNMTNO = gintIni端末
+            .mintKaisya = gintIni会社
             .mstrPGMID = gstrPGMID
             '配列のMAXデータ件数
             .mintM_udt_Max = gobjIDOTZ.mudtM.Length - 1
@@ -272,7 +270,7 @@ Friend Module mod移動
             If blnRet = True Then Exit For
             If i = 3 Then Exit For
             '5秒待ち
-            System.Threading.Thread.CurrentThread.Sleep(5000)
+            System.Threading.Thread.Sleep(5000)
         Next
 
         '2004.03.04 追加START　-------------------------------
@@ -356,7 +354,7 @@ Friend Module mod返品
         End If
 
         '仕入先チェック  2003.09.29
-        gobjSIIRE.mudtSIIRE = New clsSIIRE.mclsSIIRE.Data(0) {}
+        ReDim gobjSIIRE.mudtSIIRE(0)
         gobjSIIRE.mudtSIIRE(0).mintKAISYA = gintIni会社
         gobjSIIRE.mudtSIIRE(0).mintCD = intSIIRE
         blnRet = gobjSIIRE.fnc仕入先_get()
@@ -371,7 +369,7 @@ Friend Module mod返品
         Else
             If udtSYOHN.mintSIRTAX = 9 Then
                 '部門
-                gobjBumon.mudtBUMON = New clsBUMON.mclsBUMON.Data(0) {}
+                ReDim gobjBumon.mudtBUMON(0)
                 gobjBumon.mudtBUMON(0).mintKAISYA = gintIni会社
                 gobjBumon.mudtBUMON(0).mintCD = udtSYOHN.mintBUMON
                 blnRet = gobjBumon.fnc部門_get()
@@ -435,11 +433,11 @@ Friend Module mod返品
 
         '事前準備
         Select Case udtSYOHN.mintSETKUB
-            Case Is = 9
-            Case Is = 1
+            Case 9
+            Case 1
                 intRet = fncAdd返品バラ(udtM, udtSYOHN)
 
-            Case Is = 2
+            Case 2
         End Select
 
         If intRet < 0 Then Return intRet
@@ -464,13 +462,11 @@ Friend Module mod返品
 
         Dim blnRet As Boolean           '戻り値用
         Dim intRet As Integer           '戻り値用
-        Dim intCnt As Integer
         Dim intI As Integer           'ループ用
         Dim udtMB As clsSITZ.ClsSITZ.Data_M
 
         '初期化
         udtMB = New clsSITZ.ClsSITZ.Data_M
-        intCnt = 0
 
         '商品セットデータ取り込み
         With gobjSETMF
@@ -490,8 +486,8 @@ Friend Module mod返品
 
             gobjSYOHN.sub商品_Clear_All()
             With gobjSYOHN
-                .mudtSYOHN(0).mintKAISYA = CType(gintIni会社, Short)
-                .mudtSYOHN(0).mintTENPO = CType(udtSYOHN.mintTENPO, Short)
+                .mudtSYOHN(0).mintKAISYA = gintIni会社
+                .mudtSYOHN(0).mintTENPO = udtSYOHN.mintTENPO
                 .mudtSYOHN(0).mlngCD = gobjSETMF.mudtSETMF(intI).mlngJAN
             End With
             blnRet = gobjSYOHN.fnc商品_get()
@@ -550,7 +546,6 @@ Friend Module mod返品
     '                            仮名称:fnc返品_1伝票_Insert
     '==============================================================================
     Public Function fnc返品_1伝票_Insert() As Boolean
-        Dim bln As Boolean = False
         Dim i As Integer
 
         '伝票１回分Insert対象のデータを作成
@@ -565,8 +560,8 @@ Friend Module mod返品
         gobjSITZ.mudtKey = mudtKey
 
         With gobjSITZ
-            .mintTNMTNO = CType(gintIni端末, Short)
-            .mintKaisya = CType(gintIni会社, Short)
+            .mintTNMTNO = gintIni端末
+            .mintKaisya = gintIni会社
             .mstrPGMID = gstrPGMID
             '配列のMAXデータ件数
             .mintM_udt_Max = gobjSITZ.mudtM.Length - 1
@@ -584,7 +579,7 @@ Friend Module mod返品
             If blnRet = True Then Exit For
             If i = 3 Then Exit For
             '5秒待ち
-            System.Threading.Thread.CurrentThread.Sleep(5000)
+            System.Threading.Thread.Sleep(5000)
         Next
         '2004.02.24 追加START　--------------------------
         If blnRet Then

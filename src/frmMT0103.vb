@@ -820,9 +820,6 @@ Public Class frmMT0103
 
         Dim intErrField As Integer
 
-        Dim intKubun As Integer
-        Dim intTenpo As Integer
-
         Dim strBikou As String = ""
         Dim strNMzaiko As String = ""
         Dim strWork As String = ""
@@ -1093,7 +1090,7 @@ Public Class frmMT0103
 
     'ｴﾗｰﾃﾞｰﾀの追加
     '　１行ごと追加する
-    Private Function subAppendErrFile(ByVal strRowData() As String, ByVal strErrMsg As String, ByVal str店舗名称 As String, ByVal str商品名称 As String) As Integer
+    Private Sub subAppendErrFile(ByVal strRowData() As String, ByVal strErrMsg As String, ByVal str店舗名称 As String, ByVal str商品名称 As String)
 
         Dim ii As Integer
         Dim strErrFile As String = ""
@@ -1110,10 +1107,10 @@ Public Class frmMT0103
 
         My.Computer.FileSystem.WriteAllText(strErrFile, strLine, True, System.Text.Encoding.Default)
 
-    End Function
+    End Sub
 
     'HtALl.datから売変データ抽出
-    Private Function subAppend売変File(ByVal strRowData() As String) As Integer
+    Private Sub subAppend売変File(ByVal strRowData() As String)
 
         Dim strErrFile As String = ""
         Dim strLine As String = ""
@@ -1122,20 +1119,17 @@ Public Class frmMT0103
         strLine = fncMake1Line(strRowData)
         My.Computer.FileSystem.WriteAllText(strErrFile, strLine & vbNewLine, True, System.Text.Encoding.Default)
 
-    End Function
+    End Sub
 
     'ﾊﾝﾃﾞｨｰ｢精算機毎の処理
     '　・精算機毎に繰り返し
     '　・Handyの変更は下記に影響するため要注意
     Private Sub subSyori_Handy(ByVal blnBeforeQuit As Boolean)
 
-        Dim ii As Integer
         Dim ary(C_MAX_HHT) As String
         Dim intCnt As Integer
         Dim roColDir As System.Collections.ObjectModel.ReadOnlyCollection(Of String)
         Dim diInf As System.IO.DirectoryInfo
-
-        Dim aryT() As String
 
         Dim strDir As String = gstrAPL_PATH & C_DIR_HANDY
 
@@ -1233,10 +1227,7 @@ Public Class frmMT0103
     '　・集信の変更は下記に影響するため要注意
     Private Sub subSyori_Pos()
 
-        Dim strDir As String = Application.StartupPath & "\SEND-TEN"
-
         Dim strSQL As String
-        Dim i As Integer
 
         '店母体
         strSQL = ""

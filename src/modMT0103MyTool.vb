@@ -19,7 +19,7 @@ Module modMT0103MyTool
 
         '部門から税率コード取得
         If 0 < intBumon Then
-            gobjBumon.mudtBUMON = New clsBUMON.mclsBUMON.Data(0) {}
+            ReDim gobjBumon.mudtBUMON(0)
 
             gobjBumon.mudtBUMON(0).mintKAISYA = gintIni会社
             gobjBumon.mudtBUMON(0).mintCD = intBumon
@@ -33,7 +33,7 @@ Module modMT0103MyTool
 
         '税率の取得
         If blnTax = True Then
-            gobjTaxmf.mudtTAXMF = New clsTAXMF.mclsTAXMF.Data(0) {}
+            ReDim gobjTaxmf.mudtTAXMF(0)
             With gobjTaxmf
                 .mintKAISYA = gintIni会社
                 .mintCD = intTaxNO
@@ -88,7 +88,7 @@ Module modMT0103MyTool
 
         '部門から税率コード取得
         If 0 < intBumon Then
-            gobjBumon.mudtBUMON = New clsBUMON.mclsBUMON.Data(0) {}
+            ReDim gobjBumon.mudtBUMON(0)
 
             gobjBumon.mudtBUMON(0).mintKAISYA = gintIni会社
             gobjBumon.mudtBUMON(0).mintCD = intBumon
@@ -102,7 +102,7 @@ Module modMT0103MyTool
 
         '税率の取得
         If blnTax = True Then
-            gobjTaxmf.mudtTAXMF = New clsTAXMF.mclsTAXMF.Data(0) {}
+            ReDim gobjTaxmf.mudtTAXMF(0)
             With gobjTaxmf
                 .mintKAISYA = gintIni会社
                 .mintCD = intTaxNO

@@ -23,10 +23,7 @@ Module mod仕入Mate2
         '仕入書込み処理（ ＭＡＴＥ２Ｒ，２Ｆ用 ）
 
         Dim strLine As String = fncMake1Line(strRowData)
-        Dim strHINBAN As String
         fncAdd仕入明細Mate2 = 0
-        Dim intCOLONO As Integer '色
-        Dim intSIZENO As Integer 'サイ
         Dim intSIIRE As Integer '発注Unique条件
         Dim bRet As Boolean
         Dim intZERO As Integer

@@ -185,11 +185,9 @@ Module mod売上共通
                                     ByVal intTenpo As Integer) As Integer
 
         Dim blnRet As Boolean
-        Dim intCnt, intIndex, intAryMax As Integer
+        Dim intCnt, intAryMax As Integer
         Dim udtMB As clsURTZ.ClsURTZ.Data_M
         udtMB = New clsURTZ.ClsURTZ.Data_M
-
-        intIndex = 0
 
         '化粧セット存在チェック
         intCnt = 0

@@ -47,7 +47,7 @@ Module mod発注
         End If
 
         'SEIBANNOが空の場合商品に設定されている仕入先をセット
-        gobjSIIRE.mudtSIIRE = New clsSIIRE.mclsSIIRE.Data(0) {}
+        ReDim gobjSIIRE.mudtSIIRE(0)
         With gobjSIIRE.mudtSIIRE(0)
             .mintKAISYA = gintIni会社
             .mintCD = int仕入先
@@ -69,7 +69,7 @@ Module mod発注
             int納品日 = fncGet納品日(gobjSIIRE.mudtSIIRE(0)) '発注時納品日
         End If
 
-        gobjSYOHN_H.mudtSYOHN_H = New clsSYOHN_H.mclsSYOHN_H.Data(0) {}
+        ReDim gobjSYOHN_H.mudtSYOHN_H(0)
         With gobjSYOHN_H.mudtSYOHN_H(0)
             .mintKAISYA = gintIni会社
             .mintTENPO = CInt(strRowData(HtFldNum.店番))
@@ -84,7 +84,7 @@ Module mod発注
 
         '部門マスターから部分グループを取得
 
-        gobjBumon.mudtBUMON = New clsBUMON.mclsBUMON.Data(0) {}
+        ReDim gobjBumon.mudtBUMON(0)
         With gobjBumon.mudtBUMON(0)
             .mintKAISYA = gintIni会社
             .mintCD = udtSYOHN.mintBUMON
@@ -103,7 +103,7 @@ Module mod発注
 
         With gobjHACF
             ' Two slots with slot 0 unused. The single line sits at index 1, matching Max = 1.
-            .mudtM = New clsHACF.mclsHACF.Data_M(1) {}
+            ReDim .mudtM(1)
 
             With .mudtM(1)
                 .intKAISYA = gintIni会社
