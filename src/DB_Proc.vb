@@ -25,14 +25,11 @@ Module mod仕入
 	Public Function fncAdd仕入明細(ByVal strRowData() As String, ByVal udtSYOHN As clsSYOHN.mclsSYOHN.Data) As Integer
 		Dim blnRet As Boolean
 		Dim intRet As Integer
-		Dim strBUF As String
 		Dim intSIRCD As Integer
 		Dim intDENP1 As Integer
 		Dim udt仕入M As clsSITZ.ClsSITZ.Data_M
 		udt仕入M = New clsSITZ.ClsSITZ.Data_M
 		
-		
-		strBUF = fncMake1Line(strRowData)
 		
 		'<仕入先コード>
 		'データが存在しない場合は商品の設定コードをセット（実際はCBの仕入先）

@@ -17,7 +17,6 @@ Friend Module mod移動
 
         Dim intRet As Integer           '戻り値用
         Dim udtM As clsIDOT.ClsIDOT.Data_M
-        Dim str1Line As String          '１行改行文字付文字列
         Dim intTEN As Integer           '転入先店舗
         Dim intTEN2 As Integer         '転入元店舗
         Dim intR_HINKUBN As Integer     '残品区分
@@ -25,9 +24,6 @@ Friend Module mod移動
         Dim intZKOSIN As Integer        '在庫進
         Dim intNDATE As Integer         '納品日
         Dim intKUBN As Integer
-
-        '１行改行文字付文字列作成
-        str1Line = modToDB.fncMake1Line(strRowData)
 
         udtM = New clsIDOT.ClsIDOT.Data_M
         intRet = 0
@@ -325,12 +321,8 @@ Friend Module mod返品
         Dim blnRet As Boolean           '戻り値用
         Dim intRet As Integer           '戻り値用
         Dim udtM As clsSITZ.ClsSITZ.Data_M
-        Dim str1Line As String          '１行改行文字付文字列
         Dim intSIIRE As Integer         '仕入先
         Dim intKUBN As Integer
-
-        '１行改行文字付文字列作成
-        str1Line = modToDB.fncMake1Line(strRowData)
 
         udtM = New clsSITZ.ClsSITZ.Data_M
         intSIIRE = 0

@@ -22,7 +22,6 @@ Module mod仕入Mate2
     Public Function fncAdd仕入明細Mate2(ByVal strRowData() As String, ByVal objHACYU As clsHACY.ClsHACY) As Integer
         '仕入書込み処理（ ＭＡＴＥ２Ｒ，２Ｆ用 ）
 
-        Dim strLine As String = fncMake1Line(strRowData)
         fncAdd仕入明細Mate2 = 0
         Dim intSIIRE As Integer '発注Unique条件
         Dim bRet As Boolean

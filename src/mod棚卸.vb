@@ -18,12 +18,9 @@ Module mod棚卸
                                    ByVal intErrField As Integer) As Integer
 
 
-        Dim strInput As String
         Dim intRetCD As Integer
         Dim udtM As New clsTNAT.ClsTNAT.Data_M
         Dim intSKUBN As Integer
-
-        strInput = fncMake1Line(strRowData)
 
         intSKUBN = 1 '単品
         intRetCD = 0
