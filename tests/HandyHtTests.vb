@@ -78,7 +78,7 @@ Public Class HandyHtTests
         gintIniMATE = 2
         subLoad(L("21", 1, "201", 4901234567894, 3, "000500"), L("21", 1, "202", 4901234567894, 2, "000500"),
                 L("21", 1, "203", 4901234567894, 1, "000500"), L("21", 1, "204", 4901234567894, 1))
-        Assert.Equal({"201 900 3 0 300", "202 900 2 20261215 200"}, fncTexts("SELECT DENP, HDENP, HSIKOSU, HSIENDDATE, DKEI FROM SITZM ORDER BY DENP"))
+        Assert.Equal({"201 900 3 0 300", "202 900 2 " & Format(Today, "yyyyMMdd") & " 200"}, fncTexts("SELECT DENP, HDENP, HSIKOSU, HSIENDDATE, DKEI FROM SITZM ORDER BY DENP"))
         Assert.Equal(5, CInt(fncScalar("SELECT SIKOSU FROM HACYM")))
         '仕入完了の行と、仕入先が空白（0 扱い）の行
         Assert.Equal(2, fncErrLines().Count(Function(s) s.Contains("発注未登録 又は 仕入完了")))
